@@ -1,0 +1,48 @@
+using System;
+using System.Web;
+using System.Web.SessionState;
+using System.Web.UI;
+using System.Web.UI.WebControls;
+using System.Web.UI.HtmlControls;
+using Microsoft.Web.UI.WebControls;
+
+
+namespace DataCheck.config_system
+{
+	/// <summary>
+	/// left_frame 的摘要说明。
+	/// </summary>
+	public class left_frame : System.Web.UI.Page
+	{
+		protected System.Web.UI.WebControls.Label Label1;
+		#region Web 窗体设计器生成的代码
+		private void Page_Load(object sender, System.EventArgs e)
+		{
+			if(!Page.IsPostBack)
+			{
+				// Registered only on the first request, so postbacks to this frame do not rerun
+				// the client display() routine.
+				Page.RegisterStartupScript("init","<script>display();</script>");
+			}
+		}
+
+		override protected void OnInit(EventArgs e)
+		{
+			//
+			// CODEGEN: 该调用是 ASP.NET Web 窗体设计器所必需的。
+			//
+			InitializeComponent();
+			base.OnInit(e);
+		}
+		
+		/// <summary>
+		/// 设计器支持所需的方法 - 不要使用代码编辑器修改
+		/// 此方法的内容。
+		/// </summary>
+		private void InitializeComponent()
+		{    
+			this.Load += new System.EventHandler(this.Page_Load);
+		}
+		#endregion
+	}
+}

@@ -1,0 +1,22 @@
+namespace DataCheck.setingclass
+{
+	/// <summary>
+	/// Class1 的摘要说明。
+	/// </summary>
+	public class Class1
+	{
+		/// <summary>
+		/// These fields are private with no accessors, so nothing outside this class can read or
+		/// set them.
+		/// </summary>
+		private string MeterID;
+		private string MeterName;
+		private string MeterType;
+		private string Manu;
+		private string InstallDate;
+		public Class1()
+		{
+			
+		}
+	}
+}
