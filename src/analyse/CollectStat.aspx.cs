@@ -53,7 +53,7 @@ namespace DataCheck.analyse
 			}
 			catch(Exception ex)
 			{
-				DataCheck.Error.ErrorProcess err = new DataCheck.Error.ErrorProcess(Server.MapPath("..\\"));
+				Error.ErrorProcess err = new Error.ErrorProcess(Server.MapPath("..\\"));
 				err.Add("DataCheck.analyse.CollectStat.stat_day",ex.ToString());
 
 				this.Response.Write("<span style='font-size:9pt;color:red'>数据库连接失败，请确认数据库后在使用！</span>");
@@ -110,7 +110,7 @@ namespace DataCheck.analyse
 			{
 				db.Close_Connection();
 				db = null;
-				DataCheck.Error.ErrorProcess err = new DataCheck.Error.ErrorProcess(Server.MapPath("..\\"));
+				Error.ErrorProcess err = new Error.ErrorProcess(Server.MapPath("..\\"));
 				err.Add("DataCheck.analyse.CollectStat.stat_day",ex.ToString());
 				this.Response.Write("<span style='font-size:9pt;color:red'>运行错误！请与管理员联系！</span>");
 				this.Response.End();
@@ -127,7 +127,7 @@ namespace DataCheck.analyse
 			}
 			catch(Exception ex)
 			{
-				DataCheck.Error.ErrorProcess err = new DataCheck.Error.ErrorProcess(Server.MapPath("..\\"));
+				Error.ErrorProcess err = new Error.ErrorProcess(Server.MapPath("..\\"));
 				err.Add("DataCheck.analyse.CollectStat.stat_month",ex.ToString());
 
 				this.Response.Write("<span style='font-size:9pt;color:red'>数据库连接失败，请确认数据库后在使用！</span>");
@@ -210,7 +210,7 @@ namespace DataCheck.analyse
 			{
 				db.Close_Connection();
 				db = null;
-				DataCheck.Error.ErrorProcess err = new DataCheck.Error.ErrorProcess(Server.MapPath("..\\"));
+				Error.ErrorProcess err = new Error.ErrorProcess(Server.MapPath("..\\"));
 				err.Add("DataCheck.analyse.CollectStat.stat_month",ex.ToString());
 				this.Response.Write("<span style='font-size:9pt;color:red'>运行错误！请与管理员联系！</span>");
 				this.Response.End();

@@ -5,7 +5,6 @@ namespace DataCheck.analyse
 	using System.Web.UI.WebControls;
 	using System.Web.UI.HtmlControls;
 
-	using DataSensor;
 
 	/// <summary>
 	/// Map selection page. Only the designer wiring is shown.

@@ -7,7 +7,6 @@ namespace DataCheck.analyse
 	using System.Web.UI.HtmlControls;
 
 	using System.Configuration;		//用来读取WEB配置文件
-	using DataSensor;
 
 	public class OneMeasure : System.Web.UI.Page
 	{

@@ -102,7 +102,7 @@ namespace DataCheck.analyse
             {
                 // Connection failures are logged and the response is ended before any session data
                 // is written.
-                DataCheck.Error.ErrorProcess Err = new DataCheck.Error.ErrorProcess(Server.MapPath("..\\"));
+                Error.ErrorProcess Err = new Error.ErrorProcess(Server.MapPath("..\\"));
                 Err.Add("DataCheck.analyse.operatereport.oneterm()", err.ToString());
                 Response.Write("<span style='font-size:9pt;color:red'>数据库连接失败，请确认数据库后在使用！</span>");
                 Response.End();
@@ -280,7 +280,7 @@ namespace DataCheck.analyse
                 // The connection is closed on error as well, before the failure is logged.
                 db.Close_Connection();
                 db = null;
-                DataCheck.Error.ErrorProcess Err = new DataCheck.Error.ErrorProcess(Server.MapPath("..\\"));
+                Error.ErrorProcess Err = new Error.ErrorProcess(Server.MapPath("..\\"));
                 Err.Add("DataCheck.analyse.operatereport.oneterm", err.ToString());
                 Response.Write("<span style='font-size:9pt;color:red'>运行错误！请与管理员联系！</span>");
                 ifstop = true;
@@ -301,7 +301,7 @@ namespace DataCheck.analyse
             }
             catch (Exception err)
             {
-                DataCheck.Error.ErrorProcess Err = new DataCheck.Error.ErrorProcess(Server.MapPath("..\\"));
+                Error.ErrorProcess Err = new Error.ErrorProcess(Server.MapPath("..\\"));
                 Err.Add("DataCheck.analyse.operatereport.multerm()", err.ToString());
                 Response.Write("<span style='font-size:9pt;color:red'>数据库连接失败，请确认数据库后在使用！</span>");
                 Response.End();
@@ -469,7 +469,7 @@ namespace DataCheck.analyse
             {
                 db.Close_Connection();
                 db = null;
-                DataCheck.Error.ErrorProcess Err = new DataCheck.Error.ErrorProcess(Server.MapPath("..\\"));
+                Error.ErrorProcess Err = new Error.ErrorProcess(Server.MapPath("..\\"));
                 Err.Add("DataCheck.analyse.operatereport.multerm", err.ToString());
                 Response.Write("<span style='font-size:9pt;color:red'>运行错误！请与管理员联系！</span>");
                 ifstop = true;

@@ -4,7 +4,6 @@ namespace DataCheck.config_system
 	using System.Web;
 	using System.Web.UI.WebControls;
 	using System.Web.UI.HtmlControls;
-	using st_data_access;
 
 	/// <summary>
 	///		left_frame_comm_details 的摘要说明。

@@ -319,7 +319,7 @@ namespace DataCheck.config_system{
 		private void bt_is_save_ServerClick(object sender, System.EventArgs e){
 			// 第一步：首先要进行检验，检验检测量信息的合法性
 			if(check_valid()){			
-				struct_Meter mystructmeter;
+				struct_Meter mystructmeter=new struct_Meter();
 				mystructmeter.MeasureID = lbmeasureid.Text.Trim(); 
 				mystructmeter.InstallDate = tbdate.Text.Trim(); 
 				mystructmeter.MeasureName = tbmeasurename.Text.Trim();

@@ -6,7 +6,6 @@ namespace DataCheck.config_system
 	using System.Web;
 	using System.Web.UI.WebControls;
 	using System.Web.UI.HtmlControls;
-	using Controls;
 
 	/// <summary>
 	/// Terminal settings page. Most buttons work in two steps: the server click registers a client
