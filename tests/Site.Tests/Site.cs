@@ -1,0 +1,55 @@
+using System;
+using System.Collections.Generic;
+using System.Net;
+using System.Net.Http;
+using System.Text.RegularExpressions;
+using MySqlConnector;
+
+namespace DataCheck.Tests
+{
+	/// <summary>A browser session on the running site, and the site's database.</summary>
+	public class Site
+	{
+		public static readonly string Root = "http://127.0.0.1:" + (Environment.GetEnvironmentVariable("PORT") ?? "8080") + "/";
+		public const string DBConn = "server=127.0.0.1;port=3316;database=datacheck;uid=datacheck;pwd=datacheck;charset=utf8mb4";
+		readonly HttpClient http = new HttpClient(new HttpClientHandler { AllowAutoRedirect = false, CookieContainer = new CookieContainer() });
+		public HttpResponseMessage Last;
+		public string Html;
+
+		public string Get(string path)
+		{
+			Last = http.GetAsync(Root + path).Result;
+			return Html = Last.Content.ReadAsStringAsync().Result;
+		}
+
+		/// <summary>GETs the page, then posts its form back with its hidden fields and the given values.</summary>
+		public string Post(string path, params string[] nameValues)
+		{
+			var form = new Dictionary<string, string>();
+			foreach (Match m in Regex.Matches(Get(path), "<input[^>]*type=\"hidden\"[^>]*name=\"([^\"]*)\"[^>]*value=\"([^\"]*)\""))
+				form[m.Groups[1].Value] = WebUtility.HtmlDecode(m.Groups[2].Value);
+			for (int i = 0; i < nameValues.Length; i += 2)
+				form[nameValues[i]] = nameValues[i + 1];
+			Last = http.PostAsync(Root + path, new FormUrlEncodedContent(form)).Result;
+			return Html = Last.Content.ReadAsStringAsync().Result;
+		}
+
+		public string Location => Last.Headers.Location?.ToString() ?? "";
+
+		public Site LogIn(string account = "admin", string pwd = "admin")
+		{
+			Post("login.aspx", "account", account, "pwd", pwd);
+			return this;
+		}
+
+		public static void Sql(string sql, params object[] args)
+		{
+			using var c = new MySqlConnection(DBConn);
+			c.Open();
+			using var cmd = new MySqlCommand(sql, c);
+			for (int i = 0; i < args.Length; i++)
+				cmd.Parameters.AddWithValue("@p" + i, args[i]);
+			cmd.ExecuteNonQuery();
+		}
+	}
+}
