@@ -6,12 +6,10 @@ Public Class Help
 
     'OKボタン
     Private Sub Button_Ok_Click(sender As System.Object, e As System.EventArgs) Handles Button_Ok.Click
-        Me.Dispose()
         Me.Close()
     End Sub
 
     Private Sub Help_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
-        Me.Dispose()
         Me.Close()
     End Sub
 End Class

@@ -2,7 +2,6 @@ Namespace DataCheck
 Public Class LinkSet
 
     Private Sub CloseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CloseButton.Click
-        Me.Dispose()
         Me.Close()
     End Sub
 

@@ -72,6 +72,7 @@ Public Class Main
         ' ShowDialog blocks until the Loading form closes. Main_Shown fires only after Load
         ' returns, so it displays whatever m_DCheckData holds once this dialog ends.
         Loading.ShowDialog()
+        TabControl.Visible = True
 
 
     End Sub
