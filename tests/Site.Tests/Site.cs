@@ -4,6 +4,10 @@ using System.Net;
 using System.Net.Http;
 using System.Text.RegularExpressions;
 using MySqlConnector;
+using Xunit;
+
+// One site and one database: tests run one at a time.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
 
 namespace DataCheck.Tests
 {
