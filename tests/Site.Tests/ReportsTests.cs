@@ -1,0 +1,44 @@
+using System.Text.RegularExpressions;
+using Xunit;
+
+namespace DataCheck.Tests
+{
+	/// <summary>W3 readings table, W4 operation report, W5 one point's day (terminals 7100/7101, points 710001/710101).</summary>
+	public class ReportsTests
+	{
+		const string Day = "2024-03-05";
+
+		/// <summary>Two stations with hourly samples; point 710001 (limits 0.2..0.5 of range 1) has readings 00:00..05:00, one out-of-limit alert and one sudden change.</summary>
+		static void Seed(double range = 1)
+		{
+			foreach (var t in new[] { "measuredata", "measureoutalert", "measurebreakalert", "metersetting", "terminalsetting" })
+				Site.Sql("delete from " + t + " where " + (t.StartsWith("measure") ? "measureid" : "termid") + " like '71%'");
+			Site.Sql("insert into terminalsetting(TermID,TermName,MobileNo,SaveCycle) values('7100','ra测站甲','13900007101',3600),('7101','ra测站乙','13900007102',3600)");
+			Site.Sql("insert into metersetting(TermID,MeasureID,MeasureName,DataType,PortID,C_Unit,N_Range,N_Max,N_Min) values"
+				+ "('7100','710001','ra甲压力','01','01','MPa',@p0,0.5,0.2),('7101','710101','ra乙压力','01','01','MPa',1,0.5,0.2)", range);
+			double[] v = { 0.30, 0.35, 0.62, 0.40, 0.10, 0.33 };
+			for (int h = 0; h < v.Length; h++)
+				Site.Sql("insert into measuredata(MeasureID,I_DataType,CollDateTime,N_Num,I_Tag) values('710001','01',@p0,@p1,0)", Day + " 0" + h + ":00:00", v[h]);
+			Site.Sql("insert into measuredata(MeasureID,I_DataType,CollDateTime,N_Num,I_Tag) values('710101','01',@p0,0.27,0)", Day + " 01:00:00");
+			Site.Sql("insert into measureoutalert(MeasureID,CollDateTime,N_Num,I_Tag) values('710001',@p0,0.62,1)", Day + " 02:00:00");
+			Site.Sql("insert into measurebreakalert(MeasureID,CollStartTime,N_StartNum,CollEndTime,N_EndNum) values('710001',@p0,0.4,@p1,0.1)", Day + " 03:00:00", Day + " 04:00:00");
+		}
+
+		/// <summary>The address a panel's start-up script opens in the main frame, relative to the site root.</summary>
+		static string Opened(Site s) => Regex.Match(s.Html, @"window\.open\('\.\./([^']*)','main'\)").Groups[1].Value;
+
+		[Fact]
+		public void W3_StationHoursShowTheirReadings()
+		{
+			Seed();
+			var s = new Site().LogIn();
+			s.Post("left/left_RD.aspx", "Button1", "查询", "Dropdownlist3", "7100",
+				"Webcalendar1", Day, "Webcalendar2", Day, "DropDownList1", "1", "DropDownList2", "2");
+			s.Get(Opened(s));
+			Assert.Contains("终端站点：ra测站甲", s.Html);
+			Assert.Contains("<td>01:00:00</td><td>0.350</td>", s.Html);
+			Assert.Contains("<td>02:00:00</td><td>0.620</td>", s.Html);
+			Assert.DoesNotContain("0.400", s.Html); // 03:00 is past the last hour chosen
+		}
+	}
+}
