@@ -84,7 +84,7 @@ namespace DataCheck.analyse
 				dt = db.Get_Data(SQL);
 				
 				statDT = dt.Copy();
-				statDT.Columns[0].ColumnName = "No.";
+				statDT.Columns[0].ColumnName = "No";
 				statDT.Columns[1].ColumnName = "测压点";
 				statDT.Columns[2].ColumnName = "检测数";
 				statDT.Columns[3].ColumnName = "合格数";
