@@ -228,6 +228,7 @@ namespace DataCheck.maintain
 				//当旧数据在datagrid中没有显示完整的时候读取session["oldmeasure"]
 				oldmeasure=(DataCheck.maintainclass.measureclass)Session["oldmeasure"];
 			}
+			Session["oldmeasure"]=oldmeasure;
 
 			// The client-side back() is expected to confirm and then post back through
 			// tbdopostback; the actual delete runs in myDelDataGrid.
@@ -452,7 +453,7 @@ namespace DataCheck.maintain
 		{
 			//从数据库删除
 			DataCheck.maintainclass.measureclass oldmeasure=new DataCheck.maintainclass.measureclass();
-			// Deletes the record saved in Session["oldmeasure"] by the last edit.
+			// Deletes the record saved in Session["oldmeasure"] by DeleteCommand.
 			oldmeasure=(DataCheck.maintainclass.measureclass)Session["oldmeasure"];
 			if(measuredb.Delete(oldmeasure))
 			{
