@@ -111,7 +111,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W7_RefusesTextAsThresholdAndW8ARangeEndingBeforeItStarts()
+		public void Panels_RefuseTextAsThresholdAndARangeEndingBeforeItStarts()
 		{
 			var s = new Site().LogIn();
 			s.Post(DA2, "TextBox1", "abc", "Button1", "查询");
