@@ -239,11 +239,11 @@ namespace DataCheck.config_system
 			{
 				if (dgComm.Items[i].Cells[0].Text==select_value)
 				{
-					dgComm.Items[i].BackColor=Color.FromName("#D8DABC");
+					dgComm.Items[i].BackColor=ColorTranslator.FromHtml("#D8DABC");
 				}
 				else
 				{
-					dgComm.Items[i].BackColor=Color.FromName("#F7F7F7");
+					dgComm.Items[i].BackColor=ColorTranslator.FromHtml("#F7F7F7");
 				}
 			}
 

@@ -130,6 +130,7 @@ namespace DataCheck.config_system{
 			this.is_add_back.ServerClick += new System.EventHandler(this.is_add_back_ServerClick);
 			this.is_edit.ServerClick += new System.EventHandler(this.is_edit_ServerClick);
 			this.edit_port_back.ServerClick += new System.EventHandler(this.edit_port_back_ServerClick);
+			this.btEdit.ServerClick += new System.EventHandler(this.btEdit_Click);
 			this.Load += new System.EventHandler(this.Page_Load);
 
 		}
@@ -619,9 +620,9 @@ namespace DataCheck.config_system{
 			string selectdid = hidden_meter.Value;
 			for(int i = 0 ; i<dgMeter.Items.Count ; i++){
 				if(dgMeter.Items[i].Cells[0].Text == selectdid){
-					(dgMeter.Items[i]).BackColor = Color.FromName("#CEE1ED");
+					(dgMeter.Items[i]).BackColor = ColorTranslator.FromHtml("#CEE1ED");
 				}else{
-					(dgMeter.Items[i]).BackColor = Color.FromName("#9CC1D5");
+					(dgMeter.Items[i]).BackColor = ColorTranslator.FromHtml("#9CC1D5");
 				}
 			}
 			Page.RegisterStartupScript("select","<script>scroll_to_select();</script>");

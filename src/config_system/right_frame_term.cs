@@ -110,6 +110,10 @@ namespace DataCheck.config_system
 			if (!Page.IsPostBack)
 			{
 								
+				ddlRegion.DataSource=((db_term)Session["db_term"]).get_details("select ID,Name from region order by ID");
+				ddlRegion.DataTextField="Name";
+				ddlRegion.DataValueField="ID";
+				ddlRegion.DataBind();
 				// On first load, show the first comm id and its terminals, then select the first
 				// terminal. The grid must be bound before change_color_ServerClick runs, because
 				// that method walks dgTerm.Items.
@@ -692,9 +696,9 @@ namespace DataCheck.config_system
 			string curtermid=hidden_term.Value;
 			for (int i=0;i<dgTerm.Items.Count;i++)
 				if (dgTerm.Items[i].Cells[0].Text==curtermid)
-					dgTerm.Items[i].BackColor=Color.FromName("#BCBEC0");
+					dgTerm.Items[i].BackColor=ColorTranslator.FromHtml("#BCBEC0");
 				else
-					dgTerm.Items[i].BackColor=Color.FromName("#ECEDDE");	
+					dgTerm.Items[i].BackColor=ColorTranslator.FromHtml("#ECEDDE");	
 
 			this.Page.RegisterStartupScript("select","<script>scroll_to_select();</script>");
 		}

@@ -10,8 +10,8 @@ create table commsetting (
 	CommName varchar(50),
 	MobileNo varchar(11),
 	COMPortID varchar(10),
-	CommSpeed int,
-	ReceiveCycle int,
+	CommSpeed int default 0,
+	ReceiveCycle int default 0,
 	Note varchar(100),
 	TransType int,
 	APN varchar(50),
@@ -85,10 +85,10 @@ create table metersetting (
 	C_Unit varchar(10),
 	N_Range double,
 	N_Elevation decimal(18,3),
-	N_Precision decimal(18,3),
-	N_Decimal decimal(18,3),
-	N_Scale decimal(18,3),
-	N_Offset decimal(18,3),
+	N_Precision decimal(18,0),
+	N_Decimal decimal(18,0),
+	N_Scale decimal(18,8),
+	N_Offset decimal(18,8),
 	N_Max decimal(18,3),
 	N_Min decimal(18,3),
 	N_Ratio decimal(18,3),
@@ -110,10 +110,10 @@ create table meterinfo (
 	DataType varchar(2),
 	C_Unit varchar(10),
 	N_Range double,
-	N_Precision decimal(18,3),
-	N_Decimal decimal(18,3),
-	N_Scale decimal(18,3),
-	N_Offset decimal(18,3),
+	N_Precision decimal(18,0),
+	N_Decimal decimal(18,0),
+	N_Scale decimal(18,8),
+	N_Offset decimal(18,8),
 	N_Max decimal(18,3),
 	N_Min decimal(18,3),
 	N_Ratio decimal(18,3)
@@ -509,8 +509,8 @@ end//
 
 -- Changes a meter's settings; the two report switches stay as they are when not given.
 create procedure sp_Modify_Meter(in measureid varchar(6), in measurename varchar(50),
-	in unit varchar(10), in `range` double, in elevation decimal(18,3), in `precision` decimal(18,3),
-	in `decimal` decimal(18,3), in scale decimal(18,3), in `offset` decimal(18,3),
+	in unit varchar(10), in `range` double, in elevation decimal(18,3), in `precision` decimal(18,0),
+	in `decimal` decimal(18,0), in scale decimal(18,8), in `offset` decimal(18,8),
 	in `max` decimal(18,3), in `min` decimal(18,3), in SendOutData smallint,
 	in SendChangeData smallint, in ratio decimal(18,3), in note varchar(100), in type int,
 	in `open` tinyint, out ErrMessage varchar(100))
@@ -539,16 +539,14 @@ begin
 	end if;
 end//
 
--- Moves a meter to another port of its terminal; a port holds one meter.
+-- Moves a meter to another port of its terminal (the page checks the terminal's ports for
+-- duplicates before it saves them one by one, so two meters can swap ports).
 create procedure sp_Modify_Meter_portID_for_v3(in measureid varchar(6), in portid varchar(2),
 	out ErrMessage varchar(100))
 begin
 	set ErrMessage = '';
 	if not exists (select * from metersetting m where m.MeasureID = measureid) then
 		set ErrMessage = '检测量不存在';
-	elseif exists (select * from metersetting a join metersetting b on b.TermID = a.TermID
-			where a.MeasureID = measureid and b.MeasureID <> measureid and b.PortID = portid) then
-		set ErrMessage = '该通道已被占用';
 	else
 		update metersetting m set m.PortID = portid where m.MeasureID = measureid;
 	end if;

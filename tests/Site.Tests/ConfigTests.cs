@@ -1,0 +1,155 @@
+using System.Collections.Generic;
+using System.Net;
+using System.Net.Http;
+using System.Reflection;
+using System.Text.RegularExpressions;
+using Xunit;
+
+namespace DataCheck.Tests
+{
+	/// <summary>W18 hosts, terminals and meters (config_system frames), W19 the older pages (system/).</summary>
+	public class ConfigTests
+	{
+		const string L = "config_system/left_frame_comm.aspx", D = "config_system/left_frame_comm_details.aspx",
+			T = "config_system/right_frame_term.aspx", M = "config_system/right_frame_meter.aspx";
+
+		/// <summary>Rows of this area: ids 76/76xx, names cf..., and the ids the pages reserve (marked 10000000000/20000000000).</summary>
+		static void Clean()
+		{
+			const string terms = "(TermName like 'cf%' or MobileNo in ('10000000000','20000000000') or TermID like '76%')";
+			Site.Sql("delete from metersetting where MeasureID like '76%' or MeterID like 'cf%' or TermID in (select TermID from terminalsetting where " + terms + ")");
+			Site.Sql("delete from terminal_send where TermID like '76%'");
+			Site.Sql("delete from terminalsetting where " + terms);
+			Site.Sql("delete from commsetting where CommName like 'cf%' or MobileNo in ('10000000000','20000000000') or CommID = '76'");
+			Site.Sql("delete from meterinfo where MeterID like 'cf%'");
+		}
+
+		/// <summary>Posts the page now shown back to itself, as the browser does: its hidden and text fields plus the given values.</summary>
+		static void Back(Site s, string path, params string[] nameValues)
+		{
+			var form = new Dictionary<string, string>();
+			foreach (Match m in Regex.Matches(s.Html, "<input([^>]*)>"))
+				if (Attr(m.Value, "type") == "hidden" || Attr(m.Value, "type") == "text")
+					form[Attr(m.Value, "name")] = WebUtility.HtmlDecode(Attr(m.Value, "value") ?? "");
+			for (int i = 0; i < nameValues.Length; i += 2)
+				form[nameValues[i]] = nameValues[i + 1];
+			var http = (HttpClient)typeof(Site).GetField("http", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(s);
+			s.Last = http.PostAsync(Site.Root + path, new FormUrlEncodedContent(form)).Result;
+			s.Html = s.Last.Content.ReadAsStringAsync().Result;
+		}
+
+		static string Attr(string tag, string name)
+		{
+			Match m = Regex.Match(tag, " " + name + "=\"([^\"]*)\"");
+			return m.Success ? m.Groups[1].Value : null;
+		}
+
+		/// <summary>The text of a label or the value of an input.</summary>
+		static string Val(Site s, string id)
+		{
+			Match m = Regex.Match(s.Html, "<(\\w+)[^>]* id=\"" + id + "\"[^>]*>([^<]*)");
+			return m.Groups[1].Value == "input" ? Attr(m.Value, "value") : m.Groups[2].Value;
+		}
+
+		[Fact]
+		public void W18_HostTerminalAndMeterAddedThroughTheFrames()
+		{
+			Clean();
+			Site.Sql("insert into meterinfo values('cf_p','压力计','PT','','4-20mA','01','MPa',1.6,1,3,1,0,0.6,0.1,0.05)");
+			var s = new Site();
+			s.Get(D);
+			Back(s, D, "__EVENTTARGET", "btAdd");
+			string comm = Val(s, "lbCommID");
+			Back(s, D, "__EVENTTARGET", "btEdit");
+			Back(s, D, "__EVENTTARGET", "btsave", "tbCommName", "cf主机", "tbMobileNo", "13900007600", "tbSpeed", "9600", "tbCycle", "30");
+			Assert.Contains("saved()", s.Html);
+			s.Get(L);
+			Back(s, L, "__EVENTTARGET", "saved", "hidden_comm", comm);
+			Assert.Contains("<td>" + comm + "</td><td>cf主机</td>", s.Html);
+
+			s.Get(T);
+			Back(s, T, "__EVENTTARGET", "btbycommid", "Hidden_comm", comm);
+			Back(s, T, "__EVENTTARGET", "is_add_back", "ddltermtype", "DL01");
+			string term = Val(s, "lbtermid");
+			Back(s, T, "__EVENTTARGET", "is_edit");
+			Back(s, T, "__EVENTTARGET", "bt_is_save", "tbtermname", "cf测站", "tbmobileno", "13900007601", "tbaddr", "东路1号", "tbcoll", "60");
+			Assert.Contains("<td>" + term + "</td><td>cf测站</td>", s.Html);
+
+			s.Get(M);
+			Back(s, M, "__EVENTTARGET", "btbytermid", "hidden_term", term);
+			Back(s, M, "btAdd", "新增", "ddlallmeter", "cf_p");
+			Back(s, M, "__EVENTTARGET", "is_add_back", "ddlallmeter", "cf_p");
+			Back(s, M, "__EVENTTARGET", "is_edit");
+			Back(s, M, "__EVENTTARGET", "bt_is_save", "tbmeasurename", "cf东路压力");
+			Back(s, M, "__EVENTTARGET", "btbytermid");
+			Assert.Contains("<td>" + term + "01</td><td>cf东路压力</td>", s.Html);
+			Clean();
+		}
+
+		/// <summary>Host 76 with terminal 7600 (meters 760001 on port 01, 760002 on 02) and terminal 7601.</summary>
+		static void Rows()
+		{
+			Clean();
+			Site.Sql("insert into commsetting(CommID,CommName,MobileNo) values('76','cf主机','13900007600')");
+			Site.Sql("insert into terminalsetting(TermID,TermName,Type,CommID,MobileNo,ServiceCentre,InstallDate,InstallAddr,I_Anol,I_Digi,"
+				+ "CollCycle,SaveCycle,SendCycle,N_VoltAlert,N_VoltClose,TransType,RegionID) values"
+				+ "('7600','cf甲','DL01','76','13900007600','13800100500',now(),'东路',4,4,60,15,60,11.5,10.5,0,1),"
+				+ "('7601','cf乙','DL01','76','13900007601','13800100500',now(),'西路',4,4,60,15,60,11.5,10.5,0,1)");
+			Site.Sql("insert into metersetting(MeasureID,MeasureName,TermID,PortID) values('760001','cf压力','7600','01'),('760002','cf流量','7600','02')");
+		}
+
+		[Fact]
+		public void W18_HostWithTerminalsIsKeptUntilTheyAreDeleted()
+		{
+			Rows();
+			var s = new Site();
+			s.Get(L);
+			Back(s, L, "__EVENTTARGET", "del_comm", "hidden_comm", "76");
+			Assert.Contains("下有终端，不能删除", s.Html);
+			Assert.Contains("<td>76</td>", s.Html);
+
+			s.Get(T);
+			Back(s, T, "__EVENTTARGET", "btbycommid", "Hidden_comm", "76");
+			foreach (string term in new[] { "7600", "7601" })
+			{
+				Back(s, T, "__EVENTTARGET", "btDisplay", "hidden_term", term);
+				Back(s, T, "__EVENTTARGET", "del_term");
+				Assert.Contains("del_ok()", s.Html);
+			}
+			s.Get(M);
+			Back(s, M, "__EVENTTARGET", "btbytermid", "hidden_term", "7600");
+			Assert.DoesNotContain("760001", s.Html); // the terminal's meters went with it
+
+			s.Get(L);
+			Back(s, L, "__EVENTTARGET", "del_comm", "hidden_comm", "76");
+			Assert.Contains("down_del()", s.Html);
+			Assert.DoesNotContain("<td>76</td>", s.Html);
+		}
+
+		[Fact]
+		public void W18_UsedMobileNumberAndRepeatedPortsAreRefused()
+		{
+			Rows();
+			var s = new Site();
+			s.Get(T);
+			Back(s, T, "__EVENTTARGET", "btbycommid", "Hidden_comm", "76");
+			Back(s, T, "__EVENTTARGET", "btDisplay", "hidden_term", "7601");
+			Back(s, T, "__EVENTTARGET", "is_edit");
+			Back(s, T, "__EVENTTARGET", "bt_is_save", "tbmobileno", "13900007600");
+			Assert.Contains("数据库未能修改", s.Html);
+			Back(s, T, "__EVENTTARGET", "bt_is_save", "tbmobileno", "13900007602");
+			Assert.Contains("new_add_term('7601')", s.Html);
+
+			s.Get(M);
+			Back(s, M, "__EVENTTARGET", "btbytermid", "hidden_term", "7600");
+			Back(s, M, "__EVENTTARGET", "edit_port_back");
+			Back(s, M, "__EVENTTARGET", "save_port", "dgPort$ctl01$ddlport", "01", "dgPort$ctl02$ddlport", "01");
+			Assert.Contains("端口号不能重复", s.Html);
+			Back(s, M, "__EVENTTARGET", "save_port", "dgPort$ctl01$ddlport", "02", "dgPort$ctl02$ddlport", "01");
+			Back(s, M, "__EVENTTARGET", "btbytermid");
+			string ports = s.Html.Substring(s.Html.IndexOf("id=\"dgPort\""));
+			Assert.Matches("760001(.|\\n)*selected=\"selected\" value=\"02\"(.|\\n)*760002(.|\\n)*selected=\"selected\" value=\"01\"", ports); // swapped
+			Clean();
+		}
+	}
+}
