@@ -322,7 +322,7 @@ namespace DataCheck.left
                 paraval = paraval + "&endtime=" + endtime;
 				// timeid adds the current time so each request URL differs and no cached report is
 				// shown; the main frame first shows a waiting message until the report loads.
-				this.Page.RegisterStartupScript("open","<script language=javascript>window.parent.parent.main.document.clear();window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">正在获取数据，请稍等！......</span>');window.open('../analyse/operatereport.aspx?"+paraval+"&timeid="+System.DateTime.Now.ToString()+"','main');</script>");
+				this.Page.RegisterStartupScript("open","<script language=javascript>window.parent.parent.main.document.clear();window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">正在获取数据，请稍等！......</span>');window.open('../analyse/localestate.aspx?"+paraval+"&timeid="+System.DateTime.Now.ToString()+"','main');</script>");
 			}
             else if(ListBox1.Items.Count>1)
 			{
@@ -344,7 +344,7 @@ namespace DataCheck.left
                         return;
                     paraval = paraval + "&starttime=" + starttime;
                     paraval = paraval + "&endtime=" + endtime;
-					this.Page.RegisterStartupScript("open","<script language=javascript>window.parent.parent.main.document.clear();window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">正在获取数据，请稍等！......</span>');window.open('../analyse/operatereport.aspx?"+paraval+"&timeid="+System.DateTime.Now.ToString()+"','main');</script>");
+					this.Page.RegisterStartupScript("open","<script language=javascript>window.parent.parent.main.document.clear();window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">正在获取数据，请稍等！......</span>');window.open('../analyse/localestate.aspx?"+paraval+"&timeid="+System.DateTime.Now.ToString()+"','main');</script>");
 				}
 			}
 		}

@@ -40,5 +40,88 @@ namespace DataCheck.Tests
 			Assert.Contains("<td>02:00:00</td><td>0.620</td>", s.Html);
 			Assert.DoesNotContain("0.400", s.Html); // 03:00 is past the last hour chosen
 		}
+
+		[Fact]
+		public void W4_PanelsOpenTheReportChartAndItsTable()
+		{
+			Seed();
+			var s = new Site().LogIn();
+			s.Post("left/left_OR2.aspx", "Button1", "查询", "Dropdownlist3", "7100", "Dropdownlist6", "01", "Webcalendar1", Day, "Webcalendar2", Day);
+			string report = Opened(s);
+			s.Get(report);
+			Assert.Contains("单位: MPa", s.Html);
+			Assert.Contains("<polyline", s.Html);
+			s.Post(report, "Button1", "显示数据表");
+			Assert.Contains("<td>2024-03-05 01:00:00</td><td>0.350</td>", s.Html);
+
+			s.Get("left/left_OR.aspx?measureid=710001&date=" + Day); // 运行报表 opens localestate
+			s.Get(Opened(s));
+			Assert.Contains("检测量: ra甲压力", s.Html);
+			Assert.Contains("<polyline", s.Html);
+		}
+
+		[Fact]
+		public void W5_PointsDayWithItsAlerts()
+		{
+			Seed();
+			var s = new Site().LogIn();
+			s.Get("analyse/PolinReport.aspx?measureid=710001&date=" + Day);
+			Assert.Contains("ra甲压力 " + Day, s.Html);
+			Assert.Contains("<polyline", s.Html);
+			Assert.Contains("class='out'", s.Html);
+			Assert.Contains("class='break'", s.Html);
+		}
+
+		[Fact]
+		public void W3_NoStationOrTooMuchDataIsRefused()
+		{
+			Seed();
+			var s = new Site().LogIn();
+			s.Get("analyse/RealData.aspx?type=0&starttime=" + Day + " 0:00:00&endtime=" + Day + " 1:59:59&timeid=1");
+			Assert.Contains("请先选择检测点！", s.Html);
+
+			Site.Sql("update terminalsetting set SaveCycle=1 where termid='7100'"); // 86400 slots a day
+			s.Post("left/left_RD.aspx", "Button1", "查询", "Dropdownlist3", "7100",
+				"Webcalendar1", Day, "Webcalendar2", Day, "DropDownList1", "0", "DropDownList2", "23");
+			s.Get(Opened(s));
+			Assert.Contains("选择的数据量过大", s.Html);
+		}
+
+		[Fact]
+		public void W4_OnlyASinglePointReportDrawsLimitsAndAlerts()
+		{
+			Seed();
+			var s = new Site().LogIn();
+			s.Post("left/left_OR2.aspx", "Button1", "查询", "Dropdownlist3", "7100", "Webcalendar1", Day, "Webcalendar2", Day);
+			s.Get(Opened(s));
+			Assert.Contains("上限 0.5", s.Html);
+			Assert.Contains("下限 0.2", s.Html);
+			Assert.Contains("class='out'", s.Html);
+
+			// several-point form (here with one station added): no limit lines, no alerts
+			s.Post("left/left_OR2.aspx", "Button1", "查询", "RadioButtonList1", "1", "Dropdownlist4", "7100", "Webcalendar1", Day, "Webcalendar2", Day);
+			s.Get(Opened(s));
+			Assert.Contains("type=1", s.Last.RequestMessage.RequestUri.Query);
+			Assert.Contains("<polyline", s.Html);
+			Assert.DoesNotContain("上限", s.Html);
+			Assert.DoesNotContain("class='out'", s.Html);
+		}
+
+		[Fact]
+		public void W5_EmptyDayPointWithoutRangeOrNoPoint()
+		{
+			Seed(range: 0);
+			Site.Sql("insert into measuredata(MeasureID,I_DataType,CollDateTime,N_Num,I_Tag) values('710001','01',@p0,2.4,0)", Day + " 06:00:00");
+			var s = new Site().LogIn();
+			s.Get("analyse/PolinReport.aspx?measureid=710001&date=" + Day);
+			Assert.Contains(">3</text>", s.Html); // without a range the axis ends at the highest reading, rounded up
+
+			s.Get("analyse/PolinReport.aspx?measureid=710001&date=2024-03-06");
+			Assert.Contains("无数据", s.Html);
+			Assert.DoesNotContain("<polyline", s.Html);
+
+			s.Get("analyse/PolinReport.aspx?date=" + Day);
+			Assert.Contains("请先选择检测点！", s.Html);
+		}
 	}
 }
