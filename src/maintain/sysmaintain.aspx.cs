@@ -305,6 +305,7 @@ using DataCheck.maintainclass;
 			Session["myrightnum"]=arrItem;
 			if(arrItem!=null)
 			{
+				arrItem.Sort();//MyRight lists the names in ID order
 				DataTable dt=sysmtdb.MyRight(arrItem);
 				if(dt.Rows.Count!=0)
 				{

@@ -156,11 +156,12 @@ namespace DataCheck.Tests
 		{
 			Users();
 			Site.Sql("insert into dc_userinfo(UserName,Account,PWS) values('mt甲','mt_a','pa')");
-			Site.Sql("insert into dc_mapping(account,ID) values('mt_a',15),('mt_a',16)");
+			Site.Sql("insert into dc_mapping(account,ID) values('mt_a',16),('mt_a',15)");
 			var s = new Site().LogIn();
 			s.Get(SM);
 			var r = Row(s, SM, "mt_a");
 			Click(s, SM, r + "$ctl00");
+			Assert.Matches("id=\"lbselected\"[^>]*>\\s*<option value=\"15\">测点维护</option>\\s*<option value=\"16\">用户权限</option>", s.Html);
 			string[] row = [r + "$ctl03", "mt甲", r + "$ctl04", "mt_b", r + "$ctl05", "pb"];
 			Back(s, SM, [.. row, "lbselected", "16", "tbDel", "<< 删除"]);
 			Click(s, SM, r + "$ctl00", row);
