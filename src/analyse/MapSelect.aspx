@@ -12,7 +12,7 @@ function openregion(id)
 {
 	var left=parent.frames['left'];
 	if(left && left.document.getElementById('panel')) left.document.getElementById('panel').src='left_AR.aspx?regionid='+id;
-	window.open('RealTimeMap.aspx?type=0&regionid='+id,'_self');
+	window.open('realtimemap.aspx?type=0&regionid='+id,'_self');
 }
 </script>
 </head>

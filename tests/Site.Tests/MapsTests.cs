@@ -30,7 +30,7 @@ namespace DataCheck.Tests
 		// The map of region 74 as the live map page frames it (type 0 live, 1 one day).
 		static string MapFrame(Site s, string query)
 		{
-			s.Get("analyse/RealTimeMap.aspx?" + query);
+			s.Get("analyse/realtimemap.aspx?" + query);
 			return "analyse/" + WebUtility.HtmlDecode(Regex.Match(s.Html, "src=\"(maprefresh[^\"]*)\"").Groups[1].Value);
 		}
 
