@@ -4,8 +4,10 @@
 -- type that one form of the terminal_send insert omits) are INVISIBLE.
 
 -- Communication hosts. MobileNo 20000000000 marks an ID handed out by sp_return_commid and not
--- yet saved, 10000000000 one that the configuration page has taken over for editing.
+-- yet saved, 10000000000 one that the configuration page has taken over for editing. The query
+-- page finds a host's CommID in the second column of its rows.
 create table commsetting (
+	ID int not null auto_increment unique,
 	CommID varchar(2) not null primary key,
 	CommName varchar(50),
 	MobileNo varchar(11),

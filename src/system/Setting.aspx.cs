@@ -574,7 +574,7 @@ namespace DataCheck.system
 				//首行创建LISTITEMTYPE.HEADER
 				if(itemType == ListItemType.Header)intCreatingRow=0;
 				//增加处于edit
-				if (itemType == ListItemType.EditItem || itemType == ListItemType.Item)
+				if (itemType == ListItemType.EditItem || itemType == ListItemType.Item || itemType == ListItemType.AlternatingItem)
 				{		
 					// Columns 1 to 6 are rebuilt as TextBoxes on every item creation because
 					// dynamically added controls do not survive a postback; btSaveComm_Click and
@@ -601,7 +601,7 @@ namespace DataCheck.system
 				//首行创建LISTITEMTYPE.HEADER
 				ListItemType itemType = e.Item.ItemType;
 				if(itemType == ListItemType.Header)intCreatingRow=0;
-				if (itemType == ListItemType.EditItem || itemType == ListItemType.Item)
+				if (itemType == ListItemType.EditItem || itemType == ListItemType.Item || itemType == ListItemType.AlternatingItem)
 				{		
 					for (int i = 1; i <= 6; i++)
 					{
@@ -619,10 +619,10 @@ namespace DataCheck.system
 			{
 				DataTable dtLogComm = (DataTable)Session["Setting_dtLogComm"];
 				ListItemType itemType = e.Item.ItemType;
-				if(itemType == ListItemType.EditItem)//增加处于edit
+				if(itemType == ListItemType.EditItem || itemType == ListItemType.Item)//增加处于edit
 				{		
 					// In "dtLogComm" mode the grid holds only the selected host, so row 0 is
-					// always the source; only edit items are filled here.
+					// always the source.
 					for (int i = 0; i < 7; i++)
 					{	
 						((TableRow)e.Item).Cells[i].Text = HttpUtility.HtmlEncode(dtLogComm.Rows[0][i].ToString());
@@ -634,7 +634,7 @@ namespace DataCheck.system
 			{
 				ListItemType itemType = e.Item.ItemType;//首行创建LISTITEMTYPE.HEADER
 				if(itemType == ListItemType.Header)intCreatingRow=0;
-				if (itemType == ListItemType.EditItem || itemType == ListItemType.Item)//增加处于edit
+				if (itemType == ListItemType.EditItem || itemType == ListItemType.Item || itemType == ListItemType.AlternatingItem)//增加处于edit
 				{
 					DataTable dtLogComm = (DataTable)Session["Setting_dtLogComm"];
 					((TableRow)e.Item).Cells[0].Text = dtLogComm.Rows[intCreatingRow][0].ToString();
@@ -981,7 +981,7 @@ namespace DataCheck.system
 				if(itemType == ListItemType.Header)intCreatingRow=0;
 				DataTable dtTerm = (DataTable)Session["Setting_dtTerm"];
 				//终端链接处信息安排结束之后的创建状态
-				if (itemType == ListItemType.EditItem || itemType == ListItemType.Item)
+				if (itemType == ListItemType.EditItem || itemType == ListItemType.Item || itemType == ListItemType.AlternatingItem)
 				{					
 					// Starting at column 2 keeps column 1 (the type taken from ddlLogType) as
 					// plain text; the existing note says starting at 1 breaks the delete column.
@@ -1014,7 +1014,7 @@ namespace DataCheck.system
 				ListItemType itemType = e.Item.ItemType;
 				if(itemType == ListItemType.Header)intCreatingRow=0;
 				//增加终端链接处各textbox数据变成label
-				if (itemType == ListItemType.EditItem || itemType == ListItemType.Item)
+				if (itemType == ListItemType.EditItem || itemType == ListItemType.Item || itemType == ListItemType.AlternatingItem)
 				{
 					for (int i = 2; i <= 4; i++)
 					{

@@ -18,7 +18,7 @@ namespace DataCheck.Tests
 		{
 			const string terms = "(TermName like 'cf%' or MobileNo in ('10000000000','20000000000') or TermID like '76%')";
 			Site.Sql("delete from metersetting where MeasureID like '76%' or MeterID like 'cf%' or TermID in (select TermID from terminalsetting where " + terms + ")");
-			Site.Sql("delete from terminal_send where TermID like '76%'");
+			Site.Sql("delete from terminal_send where TermID in (select TermID from terminalsetting where " + terms + ")");
 			Site.Sql("delete from terminalsetting where " + terms);
 			Site.Sql("delete from commsetting where CommName like 'cf%' or MobileNo in ('10000000000','20000000000') or CommID = '76'");
 			Site.Sql("delete from meterinfo where MeterID like 'cf%'");
@@ -49,6 +49,12 @@ namespace DataCheck.Tests
 		{
 			Match m = Regex.Match(s.Html, "<(\\w+)[^>]* id=\"" + id + "\"[^>]*>([^<]*)");
 			return m.Groups[1].Value == "input" ? Attr(m.Value, "value") : m.Groups[2].Value;
+		}
+
+		/// <summary>The page with its table cells' attributes left out.</summary>
+		static string Cells(Site s)
+		{
+			return Regex.Replace(s.Html, "<td [^>]*>", "<td>");
 		}
 
 		[Fact]
@@ -149,6 +155,56 @@ namespace DataCheck.Tests
 			Back(s, M, "__EVENTTARGET", "btbytermid");
 			string ports = s.Html.Substring(s.Html.IndexOf("id=\"dgPort\""));
 			Assert.Matches("760001(.|\\n)*selected=\"selected\" value=\"02\"(.|\\n)*760002(.|\\n)*selected=\"selected\" value=\"01\"", ports); // swapped
+			Clean();
+		}
+
+		[Fact]
+		public void W19_SettingAddsAHostWithATerminalThatTheQueryFinds()
+		{
+			Clean();
+			var s = new Site();
+			s.Get("system/Setting.aspx?type=top");
+			Back(s, "system/Setting.aspx", "btAddComm", "确认增加", "tbCommNum", "1");
+			Back(s, "system/Setting.aspx", "btSaveComm", "保存", "dgComm$ctl01$ctl00", "cf主机", "dgComm$ctl01$ctl01", "13900007600");
+			Back(s, "system/Setting.aspx", "__EVENTTARGET", "dgComm$ctl01$ctl07"); // 增加终端
+			Back(s, "system/Setting.aspx", "btAddLog", "确认增加", "tbLogNum", "2", "ddlLogType", "DL01");
+			Back(s, "system/Setting.aspx", "btSaveLog", "保存", "dgTerm$ctl01$ctl00", "cf测站", "dgTerm$ctl01$ctl01", "东路", "dgTerm$ctl01$ctl02", "13900007601",
+				"dgTerm$ctl02$ctl00", "cf测站二", "dgTerm$ctl02$ctl01", "西路", "dgTerm$ctl02$ctl02", "13900007602");
+			Assert.Equal(2, Regex.Matches(s.Html, "MeterDetails.aspx\\?TermID=").Count);
+
+			s.Get("system/inquery.aspx");
+			Back(s, "system/inquery.aspx", "__EVENTTARGET", "ddpQuery", "ddpQuery", "Term");
+			Back(s, "system/inquery.aspx", "btQuery", "查询", "ddpQuery", "Term", "tbName", "cf测");
+			s.Get(s.Location.Substring(s.Location.IndexOf("system/")));
+			Assert.Matches("cf测站</td><td>DL01</td><td>13900007601</td><td>东路</td><td>\\d\\d</td>", Cells(s));
+			Assert.Contains("cf测站二</td><td>DL01</td><td>13900007602</td><td>西路</td>", Cells(s));
+			Clean();
+		}
+
+		[Fact]
+		public void W19_QueryPagesKeepHostsWithTerminalsAndRefuseARepeatedDataType()
+		{
+			Rows();
+			Site.Sql("insert into meterinfo values('cf_p','压力计','PT','','4-20mA','01','MPa',1.6,1,3,1,0,0.6,0.1,0.05)");
+			var s = new Site();
+			s.Get("system/inquery.aspx");
+			Back(s, "system/inquery.aspx", "btQuery", "查询", "tbID", "76");
+			const string Q = "system/query_comm.aspx";
+			s.Get(Q);
+			Back(s, Q, "__EVENTTARGET", "dgComm$ctl01$ctl00"); // 修改
+			Back(s, Q, "btDel", "删除");
+			Assert.Contains("通讯主机下有终端，不能删除", s.Html);
+			Back(s, Q, "btSave", "保存", "tbName", "cf主机二");
+			Assert.Contains("<td>76</td><td>cf主机二</td>", s.Html);
+
+			const string QM = "system/query_meter.aspx?TermID=7601";
+			s.Get(QM);
+			Back(s, QM, "btAdd", "增加", "ddptype", "cf_p", "ddpdatatype", "01");
+			Assert.Contains("<td>760101</td><td>cf乙压力计</td><td>cf_p</td><td>01</td><td>01</td>", Cells(s));
+			Back(s, QM, "btAdd", "增加", "ddptype", "cf_p", "ddpdatatype", "01");
+			Assert.Contains("该数据类型已经存在", s.Html);
+			Back(s, QM, "btAdd", "增加", "ddptype", "cf_p", "ddpdatatype", "02");
+			Assert.Contains("<td>760102</td><td>cf乙压力计</td><td>cf_p</td><td>02</td><td>02</td>", Cells(s));
 			Clean();
 		}
 	}
