@@ -8,7 +8,7 @@
 <script language="javascript">
 // 模块号 -> 左侧面板（left/ 下）或主窗口的页面
 var panels={1:'left_RD.aspx',2:'left_OR.aspx',3:'left_OR2.aspx',4:'left_ls.aspx',5:'left_DA.aspx',6:'left_DA2.aspx',7:'LeftMeasure.aspx',8:'left_AB.aspx',9:'left_AP.aspx',10:'left_CS.aspx',11:'left_FR.aspx',12:'left_ms.aspx',13:'left_as_ms.aspx'};
-var pages={14:'analyseset/groupset.aspx',15:'maintain/MeasureSetting.aspx',16:'maintain/sysmaintain.aspx',17:'config_system/main_term_meter.aspx',18:'system/Setting.aspx',19:'system/inquery.aspx',12:'analyse/mapselect.aspx'};
+var pages={14:'analyseset/groupset.aspx',15:'maintain/MeasureSetting.aspx',16:'maintain/sysmaintain.aspx',17:'config_system/main_term_meter.aspx',18:'system/Setting.aspx?type=top',19:'system/inquery.aspx',12:'analyse/mapselect.aspx'};
 function showclass(n)
 {
 	for(var i=1;i<=3;i++)
