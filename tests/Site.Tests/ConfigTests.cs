@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using System.Net;
 using System.Net.Http;
-using System.Reflection;
 using System.Text.RegularExpressions;
 using Xunit;
 
@@ -24,31 +23,11 @@ namespace DataCheck.Tests
 			Site.Sql("delete from meterinfo where MeterID like 'cf%'");
 		}
 
-		/// <summary>Posts the page now shown back to itself, as the browser does: its hidden and text fields plus the given values.</summary>
-		static void Back(Site s, string path, params string[] nameValues)
-		{
-			var form = new Dictionary<string, string>();
-			foreach (Match m in Regex.Matches(s.Html, "<input([^>]*)>"))
-				if (Attr(m.Value, "type") == "hidden" || Attr(m.Value, "type") == "text")
-					form[Attr(m.Value, "name")] = WebUtility.HtmlDecode(Attr(m.Value, "value") ?? "");
-			for (int i = 0; i < nameValues.Length; i += 2)
-				form[nameValues[i]] = nameValues[i + 1];
-			var http = (HttpClient)typeof(Site).GetField("http", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(s);
-			s.Last = http.PostAsync(Site.Root + path, new FormUrlEncodedContent(form)).Result;
-			s.Html = s.Last.Content.ReadAsStringAsync().Result;
-		}
-
-		static string Attr(string tag, string name)
-		{
-			Match m = Regex.Match(tag, " " + name + "=\"([^\"]*)\"");
-			return m.Success ? m.Groups[1].Value : null;
-		}
-
 		/// <summary>The text of a label or the value of an input.</summary>
 		static string Val(Site s, string id)
 		{
 			Match m = Regex.Match(s.Html, "<(\\w+)[^>]* id=\"" + id + "\"[^>]*>([^<]*)");
-			return m.Groups[1].Value == "input" ? Attr(m.Value, "value") : m.Groups[2].Value;
+			return m.Groups[1].Value == "input" ? Site.Attr(m.Value, "value") : m.Groups[2].Value;
 		}
 
 		/// <summary>The page with its table cells' attributes left out.</summary>
@@ -64,30 +43,30 @@ namespace DataCheck.Tests
 			Site.Sql("insert into meterinfo values('cf_p','压力计','PT','','4-20mA','01','MPa',1.6,1,3,1,0,0.6,0.1,0.05)");
 			var s = new Site();
 			s.Get(D);
-			Back(s, D, "__EVENTTARGET", "btAdd");
+			s.PostBack(D, "__EVENTTARGET", "btAdd");
 			string comm = Val(s, "lbCommID");
-			Back(s, D, "__EVENTTARGET", "btEdit");
-			Back(s, D, "__EVENTTARGET", "btsave", "tbCommName", "cf主机", "tbMobileNo", "13900007600", "tbSpeed", "9600", "tbCycle", "30");
+			s.PostBack(D, "__EVENTTARGET", "btEdit");
+			s.PostBack(D, "__EVENTTARGET", "btsave", "tbCommName", "cf主机", "tbMobileNo", "13900007600", "tbSpeed", "9600", "tbCycle", "30");
 			Assert.Contains("saved()", s.Html);
 			s.Get(L);
-			Back(s, L, "__EVENTTARGET", "saved", "hidden_comm", comm);
+			s.PostBack(L, "__EVENTTARGET", "saved", "hidden_comm", comm);
 			Assert.Contains("<td>" + comm + "</td><td>cf主机</td>", s.Html);
 
 			s.Get(T);
-			Back(s, T, "__EVENTTARGET", "btbycommid", "Hidden_comm", comm);
-			Back(s, T, "__EVENTTARGET", "is_add_back", "ddltermtype", "DL01");
+			s.PostBack(T, "__EVENTTARGET", "btbycommid", "Hidden_comm", comm);
+			s.PostBack(T, "__EVENTTARGET", "is_add_back", "ddltermtype", "DL01");
 			string term = Val(s, "lbtermid");
-			Back(s, T, "__EVENTTARGET", "is_edit");
-			Back(s, T, "__EVENTTARGET", "bt_is_save", "tbtermname", "cf测站", "tbmobileno", "13900007601", "tbaddr", "东路1号", "tbcoll", "60");
+			s.PostBack(T, "__EVENTTARGET", "is_edit");
+			s.PostBack(T, "__EVENTTARGET", "bt_is_save", "tbtermname", "cf测站", "tbmobileno", "13900007601", "tbaddr", "东路1号", "tbcoll", "60");
 			Assert.Contains("<td>" + term + "</td><td>cf测站</td>", s.Html);
 
 			s.Get(M);
-			Back(s, M, "__EVENTTARGET", "btbytermid", "hidden_term", term);
-			Back(s, M, "btAdd", "新增", "ddlallmeter", "cf_p");
-			Back(s, M, "__EVENTTARGET", "is_add_back", "ddlallmeter", "cf_p");
-			Back(s, M, "__EVENTTARGET", "is_edit");
-			Back(s, M, "__EVENTTARGET", "bt_is_save", "tbmeasurename", "cf东路压力");
-			Back(s, M, "__EVENTTARGET", "btbytermid");
+			s.PostBack(M, "__EVENTTARGET", "btbytermid", "hidden_term", term);
+			s.PostBack(M, "btAdd", "新增", "ddlallmeter", "cf_p");
+			s.PostBack(M, "__EVENTTARGET", "is_add_back", "ddlallmeter", "cf_p");
+			s.PostBack(M, "__EVENTTARGET", "is_edit");
+			s.PostBack(M, "__EVENTTARGET", "bt_is_save", "tbmeasurename", "cf东路压力");
+			s.PostBack(M, "__EVENTTARGET", "btbytermid");
 			Assert.Contains("<td>" + term + "01</td><td>cf东路压力</td>", s.Html);
 			Clean();
 		}
@@ -110,24 +89,24 @@ namespace DataCheck.Tests
 			Rows();
 			var s = new Site();
 			s.Get(L);
-			Back(s, L, "__EVENTTARGET", "del_comm", "hidden_comm", "76");
+			s.PostBack(L, "__EVENTTARGET", "del_comm", "hidden_comm", "76");
 			Assert.Contains("下有终端，不能删除", s.Html);
 			Assert.Contains("<td>76</td>", s.Html);
 
 			s.Get(T);
-			Back(s, T, "__EVENTTARGET", "btbycommid", "Hidden_comm", "76");
+			s.PostBack(T, "__EVENTTARGET", "btbycommid", "Hidden_comm", "76");
 			foreach (string term in new[] { "7600", "7601" })
 			{
-				Back(s, T, "__EVENTTARGET", "btDisplay", "hidden_term", term);
-				Back(s, T, "__EVENTTARGET", "del_term");
+				s.PostBack(T, "__EVENTTARGET", "btDisplay", "hidden_term", term);
+				s.PostBack(T, "__EVENTTARGET", "del_term");
 				Assert.Contains("del_ok()", s.Html);
 			}
 			s.Get(M);
-			Back(s, M, "__EVENTTARGET", "btbytermid", "hidden_term", "7600");
+			s.PostBack(M, "__EVENTTARGET", "btbytermid", "hidden_term", "7600");
 			Assert.DoesNotContain("760001", s.Html); // the terminal's meters went with it
 
 			s.Get(L);
-			Back(s, L, "__EVENTTARGET", "del_comm", "hidden_comm", "76");
+			s.PostBack(L, "__EVENTTARGET", "del_comm", "hidden_comm", "76");
 			Assert.Contains("down_del()", s.Html);
 			Assert.DoesNotContain("<td>76</td>", s.Html);
 		}
@@ -138,21 +117,21 @@ namespace DataCheck.Tests
 			Rows();
 			var s = new Site();
 			s.Get(T);
-			Back(s, T, "__EVENTTARGET", "btbycommid", "Hidden_comm", "76");
-			Back(s, T, "__EVENTTARGET", "btDisplay", "hidden_term", "7601");
-			Back(s, T, "__EVENTTARGET", "is_edit");
-			Back(s, T, "__EVENTTARGET", "bt_is_save", "tbmobileno", "13900007600");
+			s.PostBack(T, "__EVENTTARGET", "btbycommid", "Hidden_comm", "76");
+			s.PostBack(T, "__EVENTTARGET", "btDisplay", "hidden_term", "7601");
+			s.PostBack(T, "__EVENTTARGET", "is_edit");
+			s.PostBack(T, "__EVENTTARGET", "bt_is_save", "tbmobileno", "13900007600");
 			Assert.Contains("数据库未能修改", s.Html);
-			Back(s, T, "__EVENTTARGET", "bt_is_save", "tbmobileno", "13900007602");
+			s.PostBack(T, "__EVENTTARGET", "bt_is_save", "tbmobileno", "13900007602");
 			Assert.Contains("new_add_term('7601')", s.Html);
 
 			s.Get(M);
-			Back(s, M, "__EVENTTARGET", "btbytermid", "hidden_term", "7600");
-			Back(s, M, "__EVENTTARGET", "edit_port_back");
-			Back(s, M, "__EVENTTARGET", "save_port", "dgPort$ctl01$ddlport", "01", "dgPort$ctl02$ddlport", "01");
+			s.PostBack(M, "__EVENTTARGET", "btbytermid", "hidden_term", "7600");
+			s.PostBack(M, "__EVENTTARGET", "edit_port_back");
+			s.PostBack(M, "__EVENTTARGET", "save_port", "dgPort$ctl01$ddlport", "01", "dgPort$ctl02$ddlport", "01");
 			Assert.Contains("端口号不能重复", s.Html);
-			Back(s, M, "__EVENTTARGET", "save_port", "dgPort$ctl01$ddlport", "02", "dgPort$ctl02$ddlport", "01");
-			Back(s, M, "__EVENTTARGET", "btbytermid");
+			s.PostBack(M, "__EVENTTARGET", "save_port", "dgPort$ctl01$ddlport", "02", "dgPort$ctl02$ddlport", "01");
+			s.PostBack(M, "__EVENTTARGET", "btbytermid");
 			string ports = s.Html.Substring(s.Html.IndexOf("id=\"dgPort\""));
 			Assert.Matches("760001(.|\\n)*selected=\"selected\" value=\"02\"(.|\\n)*760002(.|\\n)*selected=\"selected\" value=\"01\"", ports); // swapped
 			Clean();
@@ -164,17 +143,17 @@ namespace DataCheck.Tests
 			Clean();
 			var s = new Site();
 			s.Get("system/Setting.aspx?type=top");
-			Back(s, "system/Setting.aspx", "btAddComm", "确认增加", "tbCommNum", "1");
-			Back(s, "system/Setting.aspx", "btSaveComm", "保存", "dgComm$ctl01$ctl00", "cf主机", "dgComm$ctl01$ctl01", "13900007600");
-			Back(s, "system/Setting.aspx", "__EVENTTARGET", "dgComm$ctl01$ctl07"); // 增加终端
-			Back(s, "system/Setting.aspx", "btAddLog", "确认增加", "tbLogNum", "2", "ddlLogType", "DL01");
-			Back(s, "system/Setting.aspx", "btSaveLog", "保存", "dgTerm$ctl01$ctl00", "cf测站", "dgTerm$ctl01$ctl01", "东路", "dgTerm$ctl01$ctl02", "13900007601",
+			s.PostBack("system/Setting.aspx", "btAddComm", "确认增加", "tbCommNum", "1");
+			s.PostBack("system/Setting.aspx", "btSaveComm", "保存", "dgComm$ctl01$ctl00", "cf主机", "dgComm$ctl01$ctl01", "13900007600");
+			s.PostBack("system/Setting.aspx", "__EVENTTARGET", "dgComm$ctl01$ctl07"); // 增加终端
+			s.PostBack("system/Setting.aspx", "btAddLog", "确认增加", "tbLogNum", "2", "ddlLogType", "DL01");
+			s.PostBack("system/Setting.aspx", "btSaveLog", "保存", "dgTerm$ctl01$ctl00", "cf测站", "dgTerm$ctl01$ctl01", "东路", "dgTerm$ctl01$ctl02", "13900007601",
 				"dgTerm$ctl02$ctl00", "cf测站二", "dgTerm$ctl02$ctl01", "西路", "dgTerm$ctl02$ctl02", "13900007602");
 			Assert.Equal(2, Regex.Matches(s.Html, "MeterDetails.aspx\\?TermID=").Count);
 
 			s.Get("system/inquery.aspx");
-			Back(s, "system/inquery.aspx", "__EVENTTARGET", "ddpQuery", "ddpQuery", "Term");
-			Back(s, "system/inquery.aspx", "btQuery", "查询", "ddpQuery", "Term", "tbName", "cf测");
+			s.PostBack("system/inquery.aspx", "__EVENTTARGET", "ddpQuery", "ddpQuery", "Term");
+			s.PostBack("system/inquery.aspx", "btQuery", "查询", "ddpQuery", "Term", "tbName", "cf测");
 			s.Get(s.Location.Substring(s.Location.IndexOf("system/")));
 			Assert.Matches("cf测站</td><td>DL01</td><td>13900007601</td><td>东路</td><td>\\d\\d</td>", Cells(s));
 			Assert.Contains("cf测站二</td><td>DL01</td><td>13900007602</td><td>西路</td>", Cells(s));
@@ -188,22 +167,22 @@ namespace DataCheck.Tests
 			Site.Sql("insert into meterinfo values('cf_p','压力计','PT','','4-20mA','01','MPa',1.6,1,3,1,0,0.6,0.1,0.05)");
 			var s = new Site();
 			s.Get("system/inquery.aspx");
-			Back(s, "system/inquery.aspx", "btQuery", "查询", "tbID", "76");
+			s.PostBack("system/inquery.aspx", "btQuery", "查询", "tbID", "76");
 			const string Q = "system/query_comm.aspx";
 			s.Get(Q);
-			Back(s, Q, "__EVENTTARGET", "dgComm$ctl01$ctl00"); // 修改
-			Back(s, Q, "btDel", "删除");
+			s.PostBack(Q, "__EVENTTARGET", "dgComm$ctl01$ctl00"); // 修改
+			s.PostBack(Q, "btDel", "删除");
 			Assert.Contains("通讯主机下有终端，不能删除", s.Html);
-			Back(s, Q, "btSave", "保存", "tbName", "cf主机二");
+			s.PostBack(Q, "btSave", "保存", "tbName", "cf主机二");
 			Assert.Contains("<td>76</td><td>cf主机二</td>", s.Html);
 
 			const string QM = "system/query_meter.aspx?TermID=7601";
 			s.Get(QM);
-			Back(s, QM, "btAdd", "增加", "ddptype", "cf_p", "ddpdatatype", "01");
+			s.PostBack(QM, "btAdd", "增加", "ddptype", "cf_p", "ddpdatatype", "01");
 			Assert.Contains("<td>760101</td><td>cf乙压力计</td><td>cf_p</td><td>01</td><td>01</td>", Cells(s));
-			Back(s, QM, "btAdd", "增加", "ddptype", "cf_p", "ddpdatatype", "01");
+			s.PostBack(QM, "btAdd", "增加", "ddptype", "cf_p", "ddpdatatype", "01");
 			Assert.Contains("该数据类型已经存在", s.Html);
-			Back(s, QM, "btAdd", "增加", "ddptype", "cf_p", "ddpdatatype", "02");
+			s.PostBack(QM, "btAdd", "增加", "ddptype", "cf_p", "ddpdatatype", "02");
 			Assert.Contains("<td>760102</td><td>cf乙压力计</td><td>cf_p</td><td>02</td><td>02</td>", Cells(s));
 			Clean();
 		}

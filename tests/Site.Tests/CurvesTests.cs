@@ -2,7 +2,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Net;
 using System.Net.Http;
-using System.Reflection;
 using System.Text.RegularExpressions;
 using Xunit;
 
@@ -31,23 +30,12 @@ namespace DataCheck.Tests
 			Site.Sql("insert into measuredata(measureid,colldatetime,n_num) values('720001','2026-03-01 00:00',0.3),('720001','2026-03-01 00:20',0.31)");
 		}
 
-		/// <summary>Posts the page last shown back to itself, as the browser does (Site.Post loads it afresh first).</summary>
-		static string Back(Site s, string path, params string[] nv)
-		{
-			var form = Regex.Matches(s.Html, "<input[^>]*type=\"hidden\"[^>]*name=\"([^\"]*)\"[^>]*value=\"([^\"]*)\"").ToDictionary(m => m.Groups[1].Value, m => WebUtility.HtmlDecode(m.Groups[2].Value));
-			for (int i = 0; i < nv.Length; i += 2)
-				form[nv[i]] = nv[i + 1];
-			var http = (HttpClient)typeof(Site).GetField("http", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(s);
-			s.Last = http.PostAsync(Site.Root + path, new FormUrlEncodedContent(form)).Result;
-			return s.Html = s.Last.Content.ReadAsStringAsync().Result;
-		}
-
 		/// <summary>Picks points in the panel's auto-postback list, one postback each.</summary>
 		static void Pick(Site s, string panel, params string[] ids)
 		{
 			s.Get(panel);
 			foreach (var id in ids)
-				Back(s, panel, "__EVENTTARGET", "Dropdownlist4", "Dropdownlist4", id);
+				s.PostBack(panel, "__EVENTTARGET", "Dropdownlist4", "Dropdownlist4", id);
 		}
 
 		/// <summary>Follows the window.open of the panel's answer into the main frame; returns that page's query.</summary>
@@ -83,16 +71,16 @@ namespace DataCheck.Tests
 			Points();
 			var s = new Site().LogIn();
 			s.Post(DA, "__EVENTTARGET", "DropDownList6", "DropDownList6", "时对比曲线");
-			Back(s, DA, "Dropdownlist3", "72", "btn_gadd", "添加");
-			Back(s, DA, "Dropdownlist3", "72", "btn_gadd", "添加");
+			s.PostBack(DA, "Dropdownlist3", "72", "btn_gadd", "添加");
+			s.PostBack(DA, "Dropdownlist3", "72", "btn_gadd", "添加");
 			Assert.Equal(2, Regex.Matches(s.Html, ">cu点1<").Count); // in the point list and once in the chosen list
-			Back(s, DA, "Webcalendar3", "2026-03-01", "Button1", "查询");
+			s.PostBack(DA, "Webcalendar3", "2026-03-01", "Button1", "查询");
 			Assert.Contains("type=3&date=2026-03-01", Follow(s));
 			Assert.Equal("cu点1,cu点2", Val(s.Html, "hdn_dataname"));
 			Assert.Equal(Series(24, "0.3", "0.31", "", "0.33") + "," + Series(24), Val(s.Html, "hdn_data"));
 			Assert.Contains("<td>720001</td><td>cu点1</td><td>0.3</td><td>0.31</td><td>--</td><td>0.33</td>", s.Html);
 			s.Post(DA, "__EVENTTARGET", "DropDownList6", "DropDownList6", "日对比曲线");
-			Back(s, DA, "Button1", "查询");
+			s.PostBack(DA, "Button1", "查询");
 			Assert.Contains("alert(\"请先选择检测点！\")", s.Html); // the list is dropped with the mode
 		}
 
@@ -102,7 +90,7 @@ namespace DataCheck.Tests
 			Points();
 			var s = new Site().LogIn();
 			Pick(s, DA2, "720001", "720101");
-			Back(s, DA2, "Webcalendar1", "2026-03-01", "Webcalendar2", "2026-03-02", "Dropdownlist1", "最小值小于", "TextBox1", "0.27", "Button1", "查询");
+			s.PostBack(DA2, "Webcalendar1", "2026-03-01", "Webcalendar2", "2026-03-02", "Dropdownlist1", "最小值小于", "TextBox1", "0.27", "Button1", "查询");
 			Assert.Contains("class=1&num=0.27", Follow(s));
 			Assert.Contains("最小值 &lt; 0.27MPa", s.Html);
 			Assert.Contains("<td>720001</td><td>cu点1</td><td>2026-3-1</td><td>0.330</td><td>0.530</td><td style=\"color:red;\">0.230</td>", s.Html);
@@ -126,7 +114,7 @@ namespace DataCheck.Tests
 			Points();
 			var s = new Site().LogIn();
 			Pick(s, RM, "720001", "720101");
-			Back(s, RM, "Webcalendar1", "2026-03-01", "DropDownList1", "0", "Webcalendar2", "2026-03-01", "DropDownList2", "23", "Button1", "查询");
+			s.PostBack(RM, "Webcalendar1", "2026-03-01", "DropDownList1", "0", "Webcalendar2", "2026-03-01", "DropDownList2", "23", "Button1", "查询");
 			var query = Follow(s);
 			Assert.Contains("var dataStr=\"0.33,0.38\";", s.Html); // a whole day: the day rows
 			Assert.Contains("OneMeasure.aspx'+location.search", s.Html);
@@ -142,7 +130,7 @@ namespace DataCheck.Tests
 			Points();
 			var s = new Site().LogIn();
 			Pick(s, RM, "720001", "720101");
-			Back(s, RM, "Webcalendar1", "2026-03-01", "DropDownList1", "0", "Webcalendar2", "2026-03-01", "DropDownList2", "1", "Button1", "查询");
+			s.PostBack(RM, "Webcalendar1", "2026-03-01", "DropDownList1", "0", "Webcalendar2", "2026-03-01", "DropDownList2", "1", "Button1", "查询");
 			Follow(s);
 			Assert.Contains("var dataStr=\"0.305,0\";", s.Html);
 			Assert.Contains("<td>720101</td><td>cu点2</td><td>--</td>", s.Html);

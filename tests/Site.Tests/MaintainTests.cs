@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using System.Net;
 using System.Net.Http;
-using System.Reflection;
 using System.Text.RegularExpressions;
 using Xunit;
 
@@ -12,22 +11,9 @@ namespace DataCheck.Tests
 	{
 		const string MS = "maintain/MeasureSetting.aspx", NM = "maintain/newMeasureSetting.aspx", SM = "maintain/sysmaintain.aspx";
 
-		/// <summary>Posts the page last shown back to itself, as the browser does (Site.Post loads it afresh first).</summary>
-		static string Back(Site s, string path, params string[] nv)
-		{
-			var form = new Dictionary<string, string>();
-			foreach (Match m in Regex.Matches(s.Html, "<input[^>]*type=\"hidden\"[^>]*name=\"([^\"]*)\"[^>]*value=\"([^\"]*)\""))
-				form[m.Groups[1].Value] = WebUtility.HtmlDecode(m.Groups[2].Value);
-			for (int i = 0; i < nv.Length; i += 2)
-				form[nv[i]] = nv[i + 1];
-			var http = (HttpClient)typeof(Site).GetField("http", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(s);
-			s.Last = http.PostAsync(Site.Root + path, new FormUrlEncodedContent(form)).Result;
-			return s.Html = s.Last.Content.ReadAsStringAsync().Result;
-		}
-
 		/// <summary>Clicks a link button of the grid (its postback target).</summary>
 		static string Click(Site s, string path, string target, params string[] nv) =>
-			Back(s, path, [.. nv, "__EVENTTARGET", target, "__EVENTARGUMENT", ""]);
+			s.PostBack(path, [.. nv, "__EVENTTARGET", target, "__EVENTARGUMENT", ""]);
 
 		/// <summary>The control prefix (DataGrid1$ctlNN) of the grid row showing text, turning the pages until it is found.</summary>
 		static string Row(Site s, string path, string text)
@@ -71,7 +57,7 @@ namespace DataCheck.Tests
 			Assert.Contains("<td>750001</td><td>mt改名</td><td>2</td><td>新地址</td><td>7</td><td>8</td>", s.Html);
 			Click(s, MS, r + "$ctl01");
 			Assert.Contains("back();", s.Html); // the page asks to confirm, then posts back through tbdopostback
-			Back(s, MS, "__EVENTTARGET", "tbdopostback", "tbdopostback", "a");
+			s.PostBack(MS, "__EVENTTARGET", "tbdopostback", "tbdopostback", "a");
 			s.Post(MS, "tbMeaID", "750001", "btQuery", "查询");
 			Assert.DoesNotContain("<td>750001</td>", s.Html);
 		}
@@ -108,10 +94,10 @@ namespace DataCheck.Tests
 			Assert.DoesNotContain("back();", s.Html);
 			Click(s, MS, a + "$ctl01"); // 取消
 			Click(s, MS, b + "$ctl01");
-			Back(s, MS, "__EVENTTARGET", "tbdopostback", "tbdopostback", "b"); // not confirmed
+			s.PostBack(MS, "__EVENTTARGET", "tbdopostback", "tbdopostback", "b"); // not confirmed
 			Assert.Contains("<td>750002</td>", s.Html);
 			Click(s, MS, b + "$ctl01");
-			Back(s, MS, "__EVENTTARGET", "tbdopostback", "tbdopostback", "a");
+			s.PostBack(MS, "__EVENTTARGET", "tbdopostback", "tbdopostback", "a");
 			Assert.Contains("<td>750001</td>", s.Html); // the last search shown again
 			Assert.DoesNotContain("<td>750002</td>", s.Html);
 		}
@@ -122,7 +108,7 @@ namespace DataCheck.Tests
 			s.Post(SM, "btnew", "新增用户");
 			var r = Regex.Match(s.Html, @"name=""(DataGrid1\$ctl\d+)\$ctl03""").Groups[1].Value;
 			string[] row = [r + "$ctl03", "mt测试员", r + "$ctl04", account, r + "$ctl05", pws];
-			Back(s, SM, [.. row, "lbAllItem", "15", "tbAdd", "添加 >>"]);
+			s.PostBack(SM, [.. row, "lbAllItem", "15", "tbAdd", "添加 >>"]);
 			Assert.Matches("id=\"lbselected\"[^>]*>\\s*<option value=\"15\">", s.Html);
 			Click(s, SM, r + "$ctl00", row);
 		}
@@ -163,7 +149,7 @@ namespace DataCheck.Tests
 			Click(s, SM, r + "$ctl00");
 			Assert.Matches("id=\"lbselected\"[^>]*>\\s*<option value=\"15\">测点维护</option>\\s*<option value=\"16\">用户权限</option>", s.Html);
 			string[] row = [r + "$ctl03", "mt甲", r + "$ctl04", "mt_b", r + "$ctl05", "pb"];
-			Back(s, SM, [.. row, "lbselected", "16", "tbDel", "<< 删除"]);
+			s.PostBack(SM, [.. row, "lbselected", "16", "tbDel", "<< 删除"]);
 			Click(s, SM, r + "$ctl00", row);
 			Assert.Contains("default.aspx", new Site().LogIn("mt_b", "pb").Location);
 			Assert.DoesNotContain("default.aspx", new Site().LogIn("mt_a", "pa").Location);

@@ -29,13 +29,27 @@ namespace DataCheck.Tests
 		/// <summary>GETs the page, then posts its form back with its hidden fields and the given values.</summary>
 		public string Post(string path, params string[] nameValues)
 		{
+			Get(path);
+			return PostBack(path, nameValues);
+		}
+
+		/// <summary>Posts the page now shown back to itself, as the browser does: its hidden and text fields plus the given values.</summary>
+		public string PostBack(string path, params string[] nameValues)
+		{
 			var form = new Dictionary<string, string>();
-			foreach (Match m in Regex.Matches(Get(path), "<input[^>]*type=\"hidden\"[^>]*name=\"([^\"]*)\"[^>]*value=\"([^\"]*)\""))
-				form[m.Groups[1].Value] = WebUtility.HtmlDecode(m.Groups[2].Value);
+			foreach (Match m in Regex.Matches(Html, "<input([^>]*)>"))
+				if (Attr(m.Value, "type") == "hidden" || Attr(m.Value, "type") == "text")
+					form[Attr(m.Value, "name")] = WebUtility.HtmlDecode(Attr(m.Value, "value") ?? "");
 			for (int i = 0; i < nameValues.Length; i += 2)
 				form[nameValues[i]] = nameValues[i + 1];
 			Last = http.PostAsync(Root + path, new FormUrlEncodedContent(form)).Result;
 			return Html = Last.Content.ReadAsStringAsync().Result;
+		}
+
+		public static string Attr(string tag, string name)
+		{
+			Match m = Regex.Match(tag, " " + name + "=\"([^\"]*)\"");
+			return m.Success ? m.Groups[1].Value : null;
 		}
 
 		public string Location => Last.Headers.Location?.ToString() ?? "";
