@@ -38,14 +38,8 @@ namespace DataCheck.Tests
 				s.PostBack(panel, "__EVENTTARGET", "Dropdownlist4", "Dropdownlist4", id);
 		}
 
-		/// <summary>Follows the window.open of the panel's answer into the main frame; returns that page's query.</summary>
-		static string Follow(Site s)
-		{
-			var m = Regex.Match(s.Html, @"window\.open\('\.\./(analyse/[^?]*)\?([^']*)','main'\)");
-			Assert.True(m.Success, s.Html);
-			s.Get(m.Groups[1].Value + "?" + m.Groups[2].Value);
-			return m.Groups[2].Value;
-		}
+		/// <summary>Follows the panel's answer into the main frame; returns that page's query.</summary>
+		static string Follow(Site s) => s.FollowMain().Split('?')[1];
 
 		static string Val(string html, string id) => WebUtility.HtmlDecode(Regex.Match(html, "id=\"" + id + "\"[^>]*value=\"([^\"]*)\"").Groups[1].Value);
 

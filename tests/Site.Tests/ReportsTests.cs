@@ -24,9 +24,6 @@ namespace DataCheck.Tests
 			Site.Sql("insert into measurebreakalert(MeasureID,CollStartTime,N_StartNum,CollEndTime,N_EndNum) values('710001',@p0,0.4,@p1,0.1)", Day + " 03:00:00", Day + " 04:00:00");
 		}
 
-		/// <summary>The address a panel's start-up script opens in the main frame, relative to the site root.</summary>
-		static string Opened(Site s) => Regex.Match(s.Html, @"window\.open\('\.\./([^']*)','main'\)").Groups[1].Value;
-
 		[Fact]
 		public void W3_StationHoursShowTheirReadings()
 		{
@@ -34,7 +31,7 @@ namespace DataCheck.Tests
 			var s = new Site().LogIn();
 			s.Post("left/left_RD.aspx", "Button1", "查询", "Dropdownlist3", "7100",
 				"Webcalendar1", Day, "Webcalendar2", Day, "DropDownList1", "1", "DropDownList2", "2");
-			s.Get(Opened(s));
+			s.FollowMain();
 			Assert.Contains("终端站点：ra测站甲", s.Html);
 			Assert.Contains("<td>01:00:00</td><td>0.350</td>", s.Html);
 			Assert.Contains("<td>02:00:00</td><td>0.620</td>", s.Html);
@@ -47,15 +44,14 @@ namespace DataCheck.Tests
 			Seed();
 			var s = new Site().LogIn();
 			s.Post("left/left_OR2.aspx", "Button1", "查询", "Dropdownlist3", "7100", "Dropdownlist6", "01", "Webcalendar1", Day, "Webcalendar2", Day);
-			string report = Opened(s);
-			s.Get(report);
+			string report = s.FollowMain();
 			Assert.Contains("单位: MPa", s.Html);
 			Assert.Contains("<polyline", s.Html);
 			s.Post(report, "Button1", "显示数据表");
 			Assert.Contains("<td>2024-03-05 01:00:00</td><td>0.350</td>", s.Html);
 
 			s.Get("left/left_OR.aspx?measureid=710001&date=" + Day); // 运行报表 opens localestate
-			s.Get(Opened(s));
+			s.FollowMain();
 			Assert.Contains("检测量: ra甲压力", s.Html);
 			Assert.Contains("<polyline", s.Html);
 		}
@@ -83,7 +79,7 @@ namespace DataCheck.Tests
 			Site.Sql("update terminalsetting set SaveCycle=1 where termid='7100'"); // 86400 slots a day
 			s.Post("left/left_RD.aspx", "Button1", "查询", "Dropdownlist3", "7100",
 				"Webcalendar1", Day, "Webcalendar2", Day, "DropDownList1", "0", "DropDownList2", "23");
-			s.Get(Opened(s));
+			s.FollowMain();
 			Assert.Contains("选择的数据量过大", s.Html);
 		}
 
@@ -93,14 +89,14 @@ namespace DataCheck.Tests
 			Seed();
 			var s = new Site().LogIn();
 			s.Post("left/left_OR2.aspx", "Button1", "查询", "Dropdownlist3", "7100", "Webcalendar1", Day, "Webcalendar2", Day);
-			s.Get(Opened(s));
+			s.FollowMain();
 			Assert.Contains("上限 0.5", s.Html);
 			Assert.Contains("下限 0.2", s.Html);
 			Assert.Contains("class='out'", s.Html);
 
 			// several-point form (here with one station added): no limit lines, no alerts
 			s.Post("left/left_OR2.aspx", "Button1", "查询", "RadioButtonList1", "1", "Dropdownlist4", "7100", "Webcalendar1", Day, "Webcalendar2", Day);
-			s.Get(Opened(s));
+			s.FollowMain();
 			Assert.Contains("type=1", s.Last.RequestMessage.RequestUri.Query);
 			Assert.Contains("<polyline", s.Html);
 			Assert.DoesNotContain("上限", s.Html);

@@ -46,6 +46,15 @@ namespace DataCheck.Tests
 			return Html = Last.Content.ReadAsStringAsync().Result;
 		}
 
+		/// <summary>Follows the window.open of a panel's answer into the main frame; returns the address opened, relative to the site root.</summary>
+		public string FollowMain()
+		{
+			var m = Regex.Match(Html, @"window\.open\('\.\./([^']*)','main'\)");
+			Assert.True(m.Success, Html);
+			Get(m.Groups[1].Value);
+			return m.Groups[1].Value;
+		}
+
 		public static string Attr(string tag, string name)
 		{
 			Match m = Regex.Match(tag, " " + name + "=\"([^\"]*)\"");

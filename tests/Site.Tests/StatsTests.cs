@@ -28,10 +28,7 @@ namespace DataCheck.Tests
 		static string Open(Site s, string panel, params string[] values)
 		{
 			s.Post("left/" + panel, values);
-			var m = Regex.Match(s.Html, @"window\.open\('\.\./(analyse/[^']*)'");
-			Assert.True(m.Success, s.Html);
-			s.Get(m.Groups[1].Value);
-			return m.Groups[1].Value;
+			return s.FollowMain();
 		}
 
 		static string AB(Site s, string measureid, string type, string from = "2020-11-03", string to = "2020-11-03") =>
