@@ -55,6 +55,7 @@ Module Ui
         Implements IDisposable
 
         Private ReadOnly _listener As New HttpListener()
+        Private ReadOnly _body() As Byte
         Public ReadOnly Url As String
 
         Sub New(ByVal body As String)
@@ -63,19 +64,22 @@ Module Ui
             Dim port As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
             probe.Stop()
             Url = "http://127.0.0.1:" & port & "/ip.html"
+            _body = Text.Encoding.ASCII.GetBytes(body)
             _listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
             _listener.Start()
-            Threading.Tasks.Task.Run(Sub()
-                                         While _listener.IsListening
-                                             Try
-                                                 Dim ctx As HttpListenerContext = _listener.GetContext()
-                                                 Dim bytes() As Byte = Text.Encoding.ASCII.GetBytes(body)
-                                                 ctx.Response.OutputStream.Write(bytes, 0, bytes.Length)
-                                                 ctx.Response.Close()
-                                             Catch ex As Exception
-                                             End Try
-                                         End While
-                                     End Sub)
+            _listener.BeginGetContext(AddressOf Answer, Nothing)
+        End Sub
+
+        ' Answers one request and waits for the next without holding a thread: under Mono a thread
+        ' blocked in GetContext outlives Close and can crash the runtime at exit.
+        Private Sub Answer(ByVal ar As IAsyncResult)
+            Try
+                Dim ctx As HttpListenerContext = _listener.EndGetContext(ar)
+                ctx.Response.OutputStream.Write(_body, 0, _body.Length)
+                ctx.Response.Close()
+                _listener.BeginGetContext(AddressOf Answer, Nothing)
+            Catch ex As Exception
+            End Try
         End Sub
 
         Sub Dispose() Implements IDisposable.Dispose
