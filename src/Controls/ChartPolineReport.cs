@@ -35,10 +35,15 @@ namespace Controls.Custom
 			return L+(span<=0 ? 0 : (t-StartTime).TotalSeconds/span*(W-L-R));
 		}
 
+		// 纵轴上端：Max 不大于 Min 时取 Min+1
+		double Top
+		{
+			get { return Max>Min ? Max : Min+1; }
+		}
+
 		double Y(double v)
 		{
-			double top=Max>Min ? Max : Min+1;
-			return H-B-(v-Min)/(top-Min)*(H-T-B);
+			return H-B-(v-Min)/(Top-Min)*(H-T-B);
 		}
 
 		static string N(double d)
@@ -75,10 +80,9 @@ namespace Controls.Custom
 			svg.AppendFormat("<svg xmlns='http://www.w3.org/2000/svg' width='{0}' height='{1}' font-size='11' font-family='sans-serif'>",W,H);
 			svg.AppendFormat("<rect x='{0}' y='{1}' width='{2}' height='{3}' fill='#ffffff' stroke='#808080'/>",L,T,W-L-R,H-T-B);
 			// 纵轴刻度：Min..Max 五等分
-			double top=Max>Min ? Max : Min+1;
 			for(int i=0;i<=5;i++)
 			{
-				double v=Min+(top-Min)*i/5;
+				double v=Min+(Top-Min)*i/5;
 				svg.AppendFormat("<line x1='{0}' y1='{1}' x2='{2}' y2='{1}' stroke='#e0e0e0'/><text x='{3}' y='{4}' text-anchor='end'>{5}</text>",L,N(Y(v)),W-R,L-4,N(Y(v)+4),N(v));
 			}
 			// 横轴刻度：不超过 12 个
