@@ -541,8 +541,7 @@ begin
 	end if;
 end//
 
--- Moves a meter to another port of its terminal (the page checks the terminal's ports for
--- duplicates before it saves them one by one, so two meters can swap ports).
+-- Moves a meter to another port of its terminal.
 create procedure sp_Modify_Meter_portID_for_v3(in measureid varchar(6), in portid varchar(2),
 	out ErrMessage varchar(100))
 begin

@@ -17,6 +17,7 @@
 		<asp:BoundColumn DataField="终端名称" HeaderText="终端名称"></asp:BoundColumn>
 		<asp:BoundColumn DataField="安装地址" HeaderText="安装地址"></asp:BoundColumn>
 		<asp:BoundColumn DataField="移动通讯号" HeaderText="移动通讯号"></asp:BoundColumn>
+		<asp:ButtonColumn Text="参数设置" CommandName="Setting"></asp:ButtonColumn>
 	</Columns>
 </asp:DataGrid>
 <b>检测量</b>

@@ -20,6 +20,7 @@
 		<asp:BoundColumn DataField="CommID" HeaderText="通讯主机编号"></asp:BoundColumn>
 		<asp:HyperLinkColumn Text="检测量" DataNavigateUrlField="TermID" DataNavigateUrlFormatString="query_meter.aspx?TermID={0}"></asp:HyperLinkColumn>
 		<asp:ButtonColumn Text="发送" CommandName="Send"></asp:ButtonColumn>
+		<asp:ButtonColumn Text="端口设置" CommandName="setting"></asp:ButtonColumn>
 		<asp:ButtonColumn Text="删除" CommandName="Delete"></asp:ButtonColumn>
 	</Columns>
 </asp:DataGrid>

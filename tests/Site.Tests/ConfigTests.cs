@@ -186,5 +186,25 @@ namespace DataCheck.Tests
 			Assert.Contains("<td>760102</td><td>cf乙压力计</td><td>cf_p</td><td>02</td><td>02</td>", Cells(s));
 			Clean();
 		}
+
+		[Fact]
+		public void W19_ConfigPortSavesAPortAndGoesBackToTheTerminals()
+		{
+			Rows();
+			var s = new Site();
+			const string Q = "system/query_term.aspx?CommID=76", P = "system/config_port.aspx?TermID=7600";
+			s.Get(Q);
+			s.PostBack(Q, "__EVENTTARGET", "dgTerm$ctl01$ctl02"); // 端口设置 of 7600
+			Assert.EndsWith("config_port.aspx?TermID=7600", s.Location);
+			s.Get(P);
+			Assert.Contains("<td>760002</td><td>cf流量</td>", Cells(s));
+			s.PostBack(P, "btSave", "保存", "dgPort$ctl02$tbPort", "03");
+			Assert.Contains("保存成功", s.Html);
+			s.Get(P);
+			Assert.Matches("760002</td><td>cf流量</td><td><input [^>]*value=\"03\"", Cells(s));
+			s.PostBack(P, "btBack", "返回");
+			Assert.EndsWith("query_term.aspx?CommID=76", s.Location);
+			Clean();
+		}
 	}
 }
