@@ -43,7 +43,7 @@ Partial Class Loading
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(320, 68)
+        Me.ClientSize = New System.Drawing.Size(320, 84)
         Me.ControlBox = False
         Me.Controls.Add(Me.LoadingBar)
         Me.Controls.Add(Me.LoadingLabel)
