@@ -428,8 +428,16 @@ namespace DataCheck.maintain
 				for(int i=3;i<=7;i++)
 				{
 					((TextBox) e.Item.Cells[i].Controls[0]).Width = Unit.Pixel(70);
+					((TextBox) e.Item.Cells[i].Controls[0]).DataBinding += new EventHandler(EmptyBox);
 				}
 			}
+		}
+
+		//Mono的BoundColumn给空值的编辑框填入"&nbsp;"，绑定后清空
+		private void EmptyBox(object sender, System.EventArgs e)
+		{
+			if(((TextBox)sender).Text=="&nbsp;")
+				((TextBox)sender).Text="";
 		}
 
 

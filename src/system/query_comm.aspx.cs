@@ -80,12 +80,12 @@ namespace DataCheck.system
 				// Grid cells 0–6 must stay in the order ID, name, mobile number, port, speed,
 				// cycle, note, or the edit boxes will be filled from the wrong columns.
 				lbID.Text= e.Item.Cells[0].Text;
-				tbName.Text=e.Item.Cells[1].Text;
-				tbNo.Text=e.Item.Cells[2].Text;
-				tbCom.Text=e.Item.Cells[3].Text;
-				tbSpeed.Text=e.Item.Cells[4].Text;
-				tbCycle.Text=e.Item.Cells[5].Text;
-				tbNote.Text=e.Item.Cells[6].Text;
+				tbName.Text=HttpUtility.HtmlDecode(e.Item.Cells[1].Text);
+				tbNo.Text=HttpUtility.HtmlDecode(e.Item.Cells[2].Text);
+				tbCom.Text=HttpUtility.HtmlDecode(e.Item.Cells[3].Text);
+				tbSpeed.Text=HttpUtility.HtmlDecode(e.Item.Cells[4].Text);
+				tbCycle.Text=HttpUtility.HtmlDecode(e.Item.Cells[5].Text);
+				tbNote.Text=HttpUtility.HtmlDecode(e.Item.Cells[6].Text);
 				// Save and delete stay disabled until a row is picked, so lbID always holds an ID
 				// when either handler runs.
 				btDel.Enabled=true;

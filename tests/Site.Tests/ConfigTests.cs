@@ -175,6 +175,7 @@ namespace DataCheck.Tests
 			Assert.Contains("通讯主机下有终端，不能删除", s.Html);
 			s.PostBack(Q, "btSave", "保存", "tbName", "cf主机二");
 			Assert.Contains("<td>76</td><td>cf主机二</td>", s.Html);
+			Assert.Equal("", Site.Sql("select Note from commsetting where CommID='76'")); // the empty note left as it was
 
 			const string QM = "system/query_meter.aspx?TermID=7601";
 			s.Get(QM);

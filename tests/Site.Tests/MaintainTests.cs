@@ -75,8 +75,10 @@ namespace DataCheck.Tests
 			s.Post(MS, "tbMeaID", "750001", "btQuery", "查询");
 			var r = Row(s, MS, "750001");
 			Click(s, MS, r + "$ctl00");
-			Click(s, MS, r + "$ctl00", r + "$ctl03", "mt一", r + "$ctl04", "1", r + "$ctl05", "", r + "$ctl06", "40000", r + "$ctl07", "0");
+			Click(s, MS, r + "$ctl00", r + "$ctl06", "40000", r + "$ctl07", "0");
 			Assert.Contains("GPS坐标X输入不正确", s.Html); // beyond Int16
+			Click(s, MS, r + "$ctl00", r + "$ctl06", "40");
+			Assert.Equal("", Site.Sql("select Address from measuresetting where MeasureID='750001'")); // the empty address left as it was
 			s.Post(MS, "tbMeaID", "750001", "btQuery", "查询");
 			Assert.DoesNotContain("<td>40000</td>", s.Html);
 		}
@@ -129,6 +131,9 @@ namespace DataCheck.Tests
 		{
 			Users();
 			var s = new Site().LogIn();
+			s.Post(SM, "btnew", "新增用户");
+			Click(s, SM, Regex.Match(s.Html, @"name=""(DataGrid1\$ctl\d+)\$ctl03""").Groups[1].Value + "$ctl00"); // 更新 with the boxes left blank
+			Assert.Contains("错误：用户名输入不正确", s.Html);
 			NewUser(s, "admin", "x");
 			Assert.Contains("账户名已存在", s.Html);
 			NewUser(s, "mt_long", "12345678901");

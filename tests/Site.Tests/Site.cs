@@ -69,14 +69,15 @@ namespace DataCheck.Tests
 			return this;
 		}
 
-		public static void Sql(string sql, params object[] args)
+		/// <summary>Runs the SQL; returns the first value it selects, if any.</summary>
+		public static object Sql(string sql, params object[] args)
 		{
 			using var c = new MySqlConnection(DBConn);
 			c.Open();
 			using var cmd = new MySqlCommand(sql, c);
 			for (int i = 0; i < args.Length; i++)
 				cmd.Parameters.AddWithValue("@p" + i, args[i]);
-			cmd.ExecuteNonQuery();
+			return cmd.ExecuteScalar();
 		}
 	}
 }
