@@ -138,11 +138,11 @@ Public Class FileClass
 
             End If
 
+            strMessage = "テキストファイルへの保存が完了しました" + Chr(13) + "ご確認ください"
+
+            MessageBox.Show(strMessage, "出力完了")
+
         End If
-
-        strMessage = "テキストファイルへの保存が完了しました" + Chr(13) + "ご確認ください"
-
-        MessageBox.Show(strMessage, "出力完了")
 
     End Sub
 

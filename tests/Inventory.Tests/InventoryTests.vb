@@ -41,12 +41,20 @@ Public Class InventoryTests
         End Try
     End Sub
 
-    ' V2: the results are written to the text file chosen in the save dialog.
+    ' V2: the results are written to the text file chosen in the save dialog; cancelled, the
+    ' dialog is all that shows (no 出力完了).
     <Fact>
     Public Sub SaveResultsAsText()
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "inventory-" & Guid.NewGuid().ToString("N") & ".txt")
         Dim f As Main = Start()
         Try
+            Dim shown As New List(Of String)
+            WithDialogs(Sub(d)
+                            shown.Add(d.Text)
+                            ' Cancel in the save dialog; OK in a message box, which has no cancel button.
+                            CType(If(d.CancelButton, d.AcceptButton), Button).PerformClick()
+                        End Sub, Sub() f.OutputTextMenu.PerformClick())
+            Assert.Equal({"保存先を選択してください"}, shown)
             WithDialogs(Sub(d) SaveAs(d, path), Sub() f.OutputTextMenu.PerformClick())
             Dim text As String = IO.File.ReadAllText(path)
             Assert.Contains("ホスト名　　　　　：" & f.HostNameText.Text, text)
