@@ -484,8 +484,8 @@ namespace DataCheck.analyse
 				dt_source.ImportRow(((DataTable)Session["or_sourcedt"]).Rows[i*div]);
 			for(i=0;i<Math.Ceiling(((DataTable)Session["or_outdt"]).Rows.Count*1.0/div);i++)
 				dt_out.ImportRow(((DataTable)Session["or_outdt"]).Rows[i*div]);
-			for(i=0;i<Math.Ceiling((((DataTable)Session["or_breakdt"]).Rows.Count - 1)*1.0/div);i++)
-				dt_break.ImportRow(((DataTable)Session["or_breakdt"]).Rows[i*div+1]);
+			for(i=0;i<Math.Ceiling(((DataTable)Session["or_breakdt"]).Rows.Count*1.0/div);i++)
+				dt_break.ImportRow(((DataTable)Session["or_breakdt"]).Rows[i*div]);
 		
 			Chat1.Max = (double)Session["or_max"];
 			Chat1.Min = 0;

@@ -495,10 +495,10 @@ namespace DataCheck.analyse
             for (int j = 0; j < Math.Ceiling((double)((DataTable)Session["or_outdt"]).Rows.Count / (double)days); j++)
                 datadt.ImportRow(((DataTable)Session["or_outdt"]).Rows[j * days]);
 
-            // Gap rows are thinned starting from row 1, so row 0 is not passed to the chart. With
-            // 7 rows and days = 2, ceil(6/2) = 3, so rows 1, 3 and 5 are imported.
-            for (int i = 0; i < Math.Ceiling((double)(((DataTable)Session["or_breakdt"]).Rows.Count - 1) / (double)days); i++)
-                breakdt.ImportRow(((DataTable)Session["or_breakdt"]).Rows[i * days + 1]);
+            // Gap rows are thinned the same way, from row 0. With 7 rows and days = 2,
+            // ceil(7/2) = 4, so rows 0, 2, 4 and 6 are imported.
+            for (int i = 0; i < Math.Ceiling((double)((DataTable)Session["or_breakdt"]).Rows.Count / (double)days); i++)
+                breakdt.ImportRow(((DataTable)Session["or_breakdt"]).Rows[i * days]);
 
             Chat1.Max = (double)Session["or_max"];
             Chat1.Min = 0;

@@ -54,6 +54,7 @@ namespace DataCheck.Tests
 			s.FollowMain();
 			Assert.Contains("检测量: ra甲压力", s.Html);
 			Assert.Contains("<polyline", s.Html);
+			Assert.Contains("class='break'", s.Html); // the one sudden change
 		}
 
 		[Fact]
@@ -93,6 +94,7 @@ namespace DataCheck.Tests
 			Assert.Contains("上限 0.5", s.Html);
 			Assert.Contains("下限 0.2", s.Html);
 			Assert.Contains("class='out'", s.Html);
+			Assert.Contains("class='break'", s.Html); // the one sudden change
 
 			// several-point form (here with one station added): no limit lines, no alerts
 			s.Post("left/left_OR2.aspx", "Button1", "查询", "RadioButtonList1", "1", "Dropdownlist4", "7100", "Webcalendar1", Day, "Webcalendar2", Day);
