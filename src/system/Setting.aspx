@@ -30,7 +30,7 @@
 		<asp:ButtonColumn Text="增加终端" CommandName="AddDataLog" CausesValidation="False"></asp:ButtonColumn>
 	</Columns>
 </asp:DataGrid>
-<asp:Button id="btSaveComm" runat="server" Text="保存通讯主机" CausesValidation="False"></asp:Button>
+<asp:Button id="btSaveComm" runat="server" Text="保存通讯主机" Visible="False" CausesValidation="False"></asp:Button>
 <br>
 <asp:Label id="Label2" runat="server" Visible="False">新增终端数量</asp:Label>
 <asp:TextBox id="tbLogNum" runat="server" Width="60px" Visible="False"></asp:TextBox>
