@@ -32,7 +32,7 @@ function changeiframe(id)
 <table width="100%" cellspacing="0">
 	<tr><td style="font-size:14pt;font-weight:bold">管网压力流量监测系统</td>
 		<td><a href="javascript:showclass(1)">数据分析</a></td><td><a href="javascript:showclass(2)">地图监控</a></td>
-		<td><a href="javascript:showclass(3)">系统维护</a></td><td><a href="login.aspx" target="_top">退出</a></td></tr>
+		<td><a href="javascript:showclass(3)">系统维护</a></td></tr>
 </table>
 <table cellspacing="0">
 	<tr id="tr1" runat="server">
