@@ -399,6 +399,8 @@ Public Class DB_Class
 
 
         BeginTransaction()
+        ' As in Edit_DCheckDB, a site added in use takes the flag from all the others first.
+        If sHP_Use = 1 Then ExecuteSql("update 管理データ set 使用フラグ = 0")
         ' The values follow the column order named in the insert.
         ExecuteSqlParams(sqlString, sHP_Name, sHP_URL, sHP_Use, sHP_del)
         CommitTransaction()

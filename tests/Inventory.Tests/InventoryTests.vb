@@ -67,7 +67,7 @@ Public Class InventoryTests
     End Sub
 
     ' V3: LinkSet adds, edits and deletes sites; an empty name is refused; the site in use gives
-    ' the global IP, and editing a site to "in use" takes the flag from the others.
+    ' the global IP, and adding or editing a site as "in use" takes the flag from the others.
     <Fact>
     Public Sub LookupSites()
         Using page As New IpPage("<html><body>Your IP: 198.51.100.23</body></html>")
@@ -90,25 +90,27 @@ Public Class InventoryTests
                 Assert.Equal("サイト名未入力", refused)
                 Assert.Equal(n, m_DBData.IDCount)
 
+                f.SiteText.Text = "ip check"
+                f.URLText.Text = page.Url
+                f.Use1Radio.Checked = True
+                f.AddBtn.PerformClick()
                 f.SiteText.Text = "other"
                 f.URLText.Text = "http://127.0.0.1/none"
                 f.Use1Radio.Checked = True
                 f.AddBtn.PerformClick()
-                f.SiteText.Text = "ip check"
-                f.URLText.Text = page.Url
-                f.Use2Radio.Checked = True
-                f.AddBtn.PerformClick()
                 Assert.Equal(n + 2, m_DBData.IDCount)
                 Assert.Equal(n + 2, f.DataGridView.Rows.Count)
+                Assert.Equal(0, m_DBData.HPUse(n))
+                Assert.Equal(m_DBData.HPID(n + 1), m_DBData.Use_flg)
 
-                f.ListCombo.SelectedIndex = n + 2
+                f.ListCombo.SelectedIndex = n + 1
                 Assert.Equal(page.Url, f.URLText.Text)
                 f.SiteText.Text = "ip check 2"
                 f.Use1Radio.Checked = True
                 f.EditBtn.PerformClick()
-                Assert.Equal("ip check 2", m_DBData.HPName(n + 1))
-                Assert.Equal(0, m_DBData.HPUse(n))
-                Assert.Equal(m_DBData.HPID(n + 1), m_DBData.Use_flg)
+                Assert.Equal("ip check 2", m_DBData.HPName(n))
+                Assert.Equal(0, m_DBData.HPUse(n + 1))
+                Assert.Equal(m_DBData.HPID(n), m_DBData.Use_flg)
 
                 Dim dc As New DataCheckClass
                 dc.DCheck_Load(3)
