@@ -433,8 +433,8 @@ namespace DataCheck.maintain
 			}
 		}
 
-		//Mono的BoundColumn给空值的编辑框填入"&nbsp;"，绑定后清空
-		private void EmptyBox(object sender, System.EventArgs e)
+		//Mono的BoundColumn给空值的编辑框填入"&nbsp;"，绑定后清空（sysmaintain也用）
+		internal static void EmptyBox(object sender, System.EventArgs e)
 		{
 			if(((TextBox)sender).Text=="&nbsp;")
 				((TextBox)sender).Text="";

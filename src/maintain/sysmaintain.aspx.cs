@@ -398,17 +398,10 @@ using DataCheck.maintainclass;
 					for(int i=2;i<5;i++)
 					{
 						((TextBox)((TableRow)e.Item).Cells[i].Controls[0]).Width=80;
-						((TextBox)((TableRow)e.Item).Cells[i].Controls[0]).DataBinding+=new EventHandler(EmptyBox);
+						((TextBox)((TableRow)e.Item).Cells[i].Controls[0]).DataBinding+=new EventHandler(measuresetting.EmptyBox);
 					}
 					break;
 			}
-		}
-
-		//Mono的BoundColumn给空值的编辑框填入"&nbsp;"，绑定后清空
-		private void EmptyBox(object sender, System.EventArgs e)
-		{
-			if(((TextBox)sender).Text=="&nbsp;")
-				((TextBox)sender).Text="";
 		}
 
 		//判断输入的合理性	
