@@ -97,7 +97,7 @@ namespace DataCheck
 			{
 				// One row per measureid; avg ignores nulls, and a measureid with no hourly rows in
 				// the range is absent rather than zero.
-				cmdText="select measureid,avg(n_avg),i_datatype from hour_analyse where measureid in ("+measureids+")";
+				cmdText="select measureid,avg(n_avg),max(i_datatype) from hour_analyse where measureid in ("+measureids+")";
 				cmdText+=" and colldatetime between '"+StartTime.ToString()+"' and '"+EndTime.ToString()+"'";
 				cmdText+=" group by measureid order by measureid";
 				dtTemp=DB.Get_Data(cmdText);
