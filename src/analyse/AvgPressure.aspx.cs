@@ -467,6 +467,7 @@ namespace DataCheck.analyse
 						{
 							throw new Exception("save record '" + i.ToString() + "' failed!"); 
 						}
+						tag = checkdata(num,tag).ToString();
 					}
 					if(int.Parse(tag)>=0)
 					{

@@ -109,7 +109,7 @@ namespace DataCheck.Tests
 			s.Post(page, Stat("1.2", "0", "0.6", "0", "0.3", "0"));
 			Assert.Contains("value=\"-1\" maxlength=\"2\" name=\"txt_tag_1\"", s.Html);
 			Assert.Contains("value=\"1\" maxlength=\"2\" name=\"txt_tag_2\"", s.Html);
-			Assert.Contains("总检测数：3", s.Html); // counted from the submitted tags
+			Assert.Contains("总检测数：2", s.Html); // counted from the saved tags: the fault is left out
 			s.Post(page, "__EVENTTARGET", "btn_del", "hdn_selectid", "3");
 			Assert.Contains("删除成功", s.Html);
 			Assert.DoesNotContain(">20:00:00</td>", s.Html);
