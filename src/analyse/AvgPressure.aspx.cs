@@ -475,12 +475,12 @@ namespace DataCheck.analyse
 						tempvalue = tempvalue + System.Convert.ToDouble(num);
 						if(System.Convert.ToDouble(num)>max)
 							max = System.Convert.ToDouble(num);
-						if(System.Convert.ToDouble(num)<min)
+						if(System.Convert.ToDouble(num)<min || n_count==1)
 							min = System.Convert.ToDouble(num);
 						if(System.Convert.ToDouble(num)>=pressure)
 						{	
 							n_hg = n_hg + 1;
-							if(n_hg==1)
+							if(n_count==1)
 							{
 								max = System.Convert.ToDouble(num);
 								min = System.Convert.ToDouble(num);

@@ -89,6 +89,8 @@ namespace DataCheck.Tests
 			Assert.Contains("value=\"2\" maxlength=\"2\" name=\"txt_tag_2\"", s.Html); // saved, flagged below the lower limit
 			Open(s, "left_CS.aspx", "DropDownList1", "0", "WebCalendar1", "2020-11-03", "Button1", "统计");
 			Assert.Contains("<td>730001</td><td>3</td><td>2</td><td>0.250</td><td>66.670</td>", s.Html);
+			s.Post(page, Stat("0.2", "0", "0.1", "2", "0.350", "0")); // the first reading below the standard pressure
+			Assert.Equal("0.350 0.100", Site.Sql("select concat(n_max,' ',n_min) from avgpressure_stat where measureid='730001' and colldate='2020-11-03'").ToString());
 		}
 
 		[Fact]
