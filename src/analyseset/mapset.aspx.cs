@@ -272,7 +272,7 @@ namespace DataCheck.analyseset
 
 
 			string info = hdn_info.Value;    //list_0,253,158;set_0,323,119;list_1,269,159;set_1,0,0;list_2,253,175;set_2,323,119; ~~~ //例子
-			rows = info.Split(';');
+			rows = info.TrimEnd(';').Split(';');
 
 			for(i=0;i<=rows.Length-1;i++)
 			{

@@ -68,6 +68,9 @@ namespace DataCheck.Tests
 			Assert.Contains("alert('保存成功！')", s.Html);
 			Assert.Contains("index=\"740101\" id=\"set_0\" style=\"left:120px;top:130px;", s.Html);
 			Assert.Matches("id=\"list_1\"[^>]*style=\"display:inline;\"", s.Html); // 0,0: back in the list
+
+			s.Post("analyseset/mapset.aspx?regionid=74", "hdn_save", "save", "hdn_info", "740101,140,150;"); // an entry ending in ';', as the format shows
+			Assert.Contains("index=\"740101\" id=\"set_0\" style=\"left:140px;top:150px;", s.Html);
 		}
 
 		[Fact]
