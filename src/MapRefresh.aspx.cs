@@ -38,7 +38,7 @@ namespace DataCheck
             }
             else //否，刷新图片
             {
-                if (Session["mr_timeid"].ToString() != Request["timeid"])
+                if ((string)Session["mr_timeid"] != Request["timeid"])
                 {
                     Page.RegisterStartupScript("open", "<script>parent.Form1.submit();</script>");
                     return;

@@ -52,6 +52,9 @@ namespace DataCheck.Tests
 
 			s.Post(frame, "hdn_opindex", "740201", "hdn_time", time);
 			Assert.Contains("index='740201' time='" + time + "' alertrecords='0'", s.Html);
+
+			s.Post("analyse/maprefresh.aspx?type=0&regionid=74"); // opened without a timeid, then refreshed
+			Assert.Contains("测点一  0.350 MPa", s.Html);
 		}
 
 		[Fact]
