@@ -442,6 +442,7 @@ namespace DataCheck
             }
             string sql = "select c_value from app_data_config where c_ename='RefreshInterval'";
             DataTable dt = mDB.Get_Data(sql);
+            mDB.Close_Connection();
             if (dt.Rows.Count > 0) return dt.Rows[0][0].ToString();
             else return "";
         }
