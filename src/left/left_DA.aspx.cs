@@ -346,6 +346,7 @@ namespace DataCheck.left
 				}
 
 			}
+			db.Close_Connection();
 
 			ViewState["listtbl"]=tbl2;
 
