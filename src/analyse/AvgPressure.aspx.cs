@@ -416,6 +416,7 @@ namespace DataCheck.analyse
 			{
 				Error.ErrorProcess errorprocess = new Error.ErrorProcess(Server.MapPath("..\\"));
 				errorprocess.Add("DataCheck.analyse.AvgPressure.saverecord",ex.ToString());
+				dbobj.Close_Connection();
 				return false;
 			}
 			dbobj.Close_Connection();
