@@ -367,9 +367,15 @@ namespace DataCheck.analyse
 				Response.End();
 			}
 			string strsql;
-			strsql = "delete from measuredata where measureid = '" + sqltext(Request["measureid"]) + "' and colldatetime='" + measureDT.Rows[int.Parse(hdn_selectid.Value)-1][0] + "'";
-			dbobj.Run_SQL(strsql);
-			dbobj.Close_Connection();
+			try
+			{
+				strsql = "delete from measuredata where measureid = '" + sqltext(Request["measureid"]) + "' and colldatetime='" + measureDT.Rows[int.Parse(hdn_selectid.Value)-1][0] + "'";
+				dbobj.Run_SQL(strsql);
+			}
+			finally
+			{
+				dbobj.Close_Connection();
+			}
 			dbobj = null;
 			return true;
 		}
