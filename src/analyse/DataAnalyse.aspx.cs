@@ -156,6 +156,10 @@ namespace DataCheck.analyse
 				DataGrid1.DataBind();     
 
 			}
+			catch(System.Threading.ThreadAbortException)
+			{
+				// Response.End above: the request ends as it should, and the abort goes on by itself.
+			}
 			catch(Exception e)
 			{
 				Error.ErrorProcess ep=new Error.ErrorProcess(Server.MapPath(@"..\"));
@@ -264,6 +268,10 @@ namespace DataCheck.analyse
 				dt.Columns[4].ColumnName="最小值";
 				DataGrid1.DataSource=dt;
 				DataGrid1.DataBind();     
+			}
+			catch(System.Threading.ThreadAbortException)
+			{
+				// Response.End above: the request ends as it should, and the abort goes on by itself.
 			}
 			catch(Exception e)
 			{
@@ -381,6 +389,10 @@ namespace DataCheck.analyse
 				DataGrid1.DataBind();     
 				
 			}
+			catch(System.Threading.ThreadAbortException)
+			{
+				// Response.End above: the request ends as it should, and the abort goes on by itself.
+			}
 			catch(Exception e)
 			{
 				Error.ErrorProcess ep=new Error.ErrorProcess(Server.MapPath(@"..\"));
@@ -497,6 +509,10 @@ namespace DataCheck.analyse
 				DataGrid1.DataSource=measurelist;
 				DataGrid1.DataBind();     
 				
+			}
+			catch(System.Threading.ThreadAbortException)
+			{
+				// Response.End above: the request ends as it should, and the abort goes on by itself.
 			}
 			catch(Exception e)
 			{
