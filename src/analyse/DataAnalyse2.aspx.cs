@@ -213,10 +213,10 @@ namespace DataCheck.analyse
 					// reach the row in the full cached table; with PageSize 25 the third row of
 					// page 2 is 2 + 1*25 = 27.
 					int pagerow = e.Item.ItemIndex + this.DataGrid1.CurrentPageIndex * this.DataGrid1.PageSize;
-					// Row values are quoted straight into the script call, so a value holding a
-					// single quote breaks the onclick handler.
-					string onclickstr = "'" + ((DataTable)Session["AN_DA2_viewDT"]).Rows[pagerow][0] + "'" 
-						+ ",'" + ((DataTable)Session["AN_DA2_viewDT"]).Rows[pagerow][2].ToString() + "'";
+					// Row values are quoted into the script call with backslashes and single quotes
+					// escaped.
+					string onclickstr = "'" + ((DataTable)Session["AN_DA2_viewDT"]).Rows[pagerow][0].ToString().Replace("\\","\\\\").Replace("'","\\'") + "'" 
+						+ ",'" + ((DataTable)Session["AN_DA2_viewDT"]).Rows[pagerow][2].ToString().Replace("\\","\\\\").Replace("'","\\'") + "'";
 					e.Item.Attributes.Add("onclick","javascript: measure_click(" + onclickstr + ")");
 					e.Item.Attributes.Add("onmouseover","javascript: Handle_MouseOver(this)");
 					e.Item.Attributes.Add("onmouseout","javascript: Handle_MouseOut(this)");					
