@@ -25,7 +25,7 @@ namespace DataCheck.analyse
 				RT_Type=Request["type"];
 			}
 			//设置地图
-			DataBase db;
+			DataBase db=null;
 			Business busi;
 			if(RT_Type=="1")
 			{
@@ -48,6 +48,7 @@ namespace DataCheck.analyse
 			}
 			catch
 			{
+				if(db!=null) db.Close_Connection();
 				td_map.Attributes["background"]="../image/shmap.gif";
 			}
 		}
