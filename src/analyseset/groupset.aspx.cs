@@ -289,6 +289,7 @@ namespace DataCheck.analyseset
 				if(dt!=null&&dt.Rows[0][0].ToString()!="0")
 				{
 					Page.RegisterStartupScript("error","<script language=javascript>alert('分组名称已存在,请重新输入!');</script>");
+					db.Close_Connection();
 					return false;
 				}
 				
@@ -338,6 +339,7 @@ namespace DataCheck.analyseset
 				if(dt!=null&&dt.Rows[0][0].ToString()!="0")
 				{
 					Page.RegisterStartupScript("error","<script language=javascript>alert('分组名称已存在,请重新输入!');</script>");
+					db.Close_Connection();
 					return false;
 				}
 				strsql="update measuregroup set groupname ='"+txt_name.Text.Replace("'","''").Replace("--","")+"',";
