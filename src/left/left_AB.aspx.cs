@@ -45,10 +45,10 @@ namespace DataCheck.left
 			// 23:59:59.
 			DropDownList2.SelectedIndex=23;
 
+			DataBase data=new DataBase();
 			try
 			{
 				string strconn=System.Configuration.ConfigurationSettings.AppSettings["DBConn"];
-				DataBase data=new DataBase();
 				data.Create_Connection(strconn);
 				// Only ids whose characters 5 and 6 are "01" are listed. The "all" row is inserted
 				// at position 0 after the query, so it always comes first whatever groupid order
@@ -71,6 +71,7 @@ namespace DataCheck.left
 				Error.ErrorProcess error=new Error.ErrorProcess(Server.MapPath("..\\"));
 				error.Add("DataCheck.analyse.left_AB.initlist",f.ToString());
 				Response.Write("<span style='font-size:9pt;color:red'>运行错误！请与管理员联系！</span>");
+				data.Close_Connection();
 				// Response.End stops the page, so the list stays empty and the error text is the
 				// only output.
 				Response.End();
