@@ -128,6 +128,7 @@ namespace DataCheck.analyse
 				ErrorProcess errp=new ErrorProcess(Server.MapPath("..\\"));
 				errp.Add("DataCheck.analyse.RelaMeasure.createchart",e.ToString());
 				Response.Write("<span style='font-size:9pt;color:red'>运行错误！请与管理员联系！</span>");
+				db.Close_Connection();
 				Response.End();
 			}
 			db.Close_Connection();
