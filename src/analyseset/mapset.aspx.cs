@@ -274,16 +274,20 @@ namespace DataCheck.analyseset
 			string info = hdn_info.Value;    //list_0,253,158;set_0,323,119;list_1,269,159;set_1,0,0;list_2,253,175;set_2,323,119; ~~~ //例子
 			rows = info.TrimEnd(';').Split(';');
 
-			for(i=0;i<=rows.Length-1;i++)
+			try
 			{
-				 tempstr = rows[i].Split(',');
-				 BLL.Set_Measuremap(tempstr[0],int.Parse(tempstr[1]),int.Parse(tempstr[2]));
+				for(i=0;i<=rows.Length-1;i++)
+				{
+					 tempstr = rows[i].Split(',');
+					 BLL.Set_Measuremap(tempstr[0],int.Parse(tempstr[1]),int.Parse(tempstr[2]));
+				}
+	
+				this.Page.RegisterStartupScript("alert","<script language=javascript>alert('保存成功！');</script>");
 			}
-	
-			this.Page.RegisterStartupScript("alert","<script language=javascript>alert('保存成功！');</script>");
-	
-
-			db.Close_Connection();
+			finally
+			{
+				db.Close_Connection();
+			}
 			db = null;
 			BLL = null;
 
