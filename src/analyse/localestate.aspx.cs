@@ -484,6 +484,8 @@ namespace DataCheck.analyse
             DateTime end = (DateTime)Session["or_endtime"];
             TimeSpan times = end - start;
             int days = times.Days;
+            if (days < 1)
+                days = 1;
             DataTable sourcedt = ((DataTable)Session["or_sourcedt"]).Clone();
             DataTable datadt = ((DataTable)Session["or_outdt"]).Clone();
             DataTable breakdt = ((DataTable)Session["or_breakdt"]).Clone();

@@ -55,6 +55,8 @@ namespace DataCheck.Tests
 			Assert.Contains("检测量: ra甲压力", s.Html);
 			Assert.Contains("<polyline", s.Html);
 			Assert.Contains("class='break'", s.Html); // the one sudden change
+			s.Get("analyse/localestate.aspx?type=0&datatype=01&starttime=" + Day + " 00:00:00&endtime=" + Day + " 05:59:59&timeid=1"); // less than a day
+			Assert.Contains("<polyline", s.Html);
 		}
 
 		[Fact]
