@@ -235,7 +235,7 @@ namespace DataCheck.left
 		private void btn_up_Click(object sender, System.EventArgs e)
 		{
 			DataTable listtbl;
-			if(this.ViewState["listtbl"]==null)
+			if(this.ViewState["termlist"]==null)
 			{
 				listtbl = new DataTable();
 				listtbl.Columns.Add("termid");
@@ -243,9 +243,8 @@ namespace DataCheck.left
 			}
 			else
 			{
-				// Rows are moved by the list box index, which works only while row positions in
-				// listtbl line up with the list box items.
-				listtbl=(DataTable)this.ViewState["listtbl"];
+				// Rows are moved by the list box index: termlist is the table ListBox1 shows.
+				listtbl=(DataTable)this.ViewState["termlist"];
 				if(ListBox1.SelectedIndex>=1)
 				{
 					DataRow tblrow=listtbl.NewRow();
@@ -263,7 +262,7 @@ namespace DataCheck.left
 					this.Page.RegisterStartupScript("focus","<script language=javascript>document.all.item('ListBox1').options["+ListBox1.SelectedIndex.ToString()+"].selected=true;</script>");
 				}
 			}
-			this.ViewState["listtbl"]=listtbl;
+			this.ViewState["termlist"]=listtbl;
 			
 			bindlistbox();
 		}
@@ -272,7 +271,7 @@ namespace DataCheck.left
 		private void btn_down_Click(object sender, System.EventArgs e)
 		{
 			DataTable listtbl;
-			if(this.ViewState["listtbl"]==null)
+			if(this.ViewState["termlist"]==null)
 			{
 				listtbl = new DataTable();
 				listtbl.Columns.Add("termid");
@@ -280,7 +279,7 @@ namespace DataCheck.left
 			}
 			else
 			{
-				listtbl=(DataTable)this.ViewState["listtbl"];
+				listtbl=(DataTable)this.ViewState["termlist"];
 				// The last item cannot move down, so the index must be at most Count-2.
 				if(ListBox1.SelectedIndex>=0 && ListBox1.SelectedIndex<=ListBox1.Items.Count-2)
 				{
@@ -295,7 +294,7 @@ namespace DataCheck.left
 					this.Page.RegisterStartupScript("focus","<script language=javascript>document.all.item('ListBox1').options["+ListBox1.SelectedIndex.ToString()+"].selected=true;</script>");
 				}
 			}
-			this.ViewState["listtbl"]=listtbl;
+			this.ViewState["termlist"]=listtbl;
 			bindlistbox();
 		}
 

@@ -57,6 +57,14 @@ namespace DataCheck.Tests
 			Assert.Contains("class='break'", s.Html); // the one sudden change
 			s.Get("analyse/localestate.aspx?type=0&datatype=01&starttime=" + Day + " 00:00:00&endtime=" + Day + " 05:59:59&timeid=1"); // less than a day
 			Assert.Contains("<polyline", s.Html);
+
+			// 上移/下移 move the stations of the list
+			s.Get("left/left_OR.aspx?measureid=710001&date=" + Day);
+			s.PostBack("left/left_OR.aspx", "Dropdownlist4", "7101");
+			s.PostBack("left/left_OR.aspx", "ListBox1", "7100", "btn_down", "下移");
+			Assert.Matches("(?s)乙.*甲", Regex.Match(s.Html, "(?s)name=\"ListBox1\".*?</select>").Value);
+			s.PostBack("left/left_OR.aspx", "ListBox1", "7100", "btn_up", "上移");
+			Assert.Matches("(?s)甲.*乙", Regex.Match(s.Html, "(?s)name=\"ListBox1\".*?</select>").Value);
 		}
 
 		[Fact]
