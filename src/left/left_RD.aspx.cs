@@ -426,7 +426,7 @@ namespace DataCheck.left
 					break;
 				case 1:
 					string condition3=this.Webcalendar1.Value.ToString()+" "+this.DropDownList1.SelectedItem.Text.ToString()+":00:00";
-					string condition4=this.Webcalendar1.Value.ToString()+" "+this.DropDownList2.SelectedItem.Text.ToString()+":59:59";
+					string condition4=this.Webcalendar2.Value.ToString()+" "+this.DropDownList2.SelectedItem.Text.ToString()+":59:59";
 					if(!checkdatetime(condition3,condition4))				
 						this.Page.RegisterStartupScript("err","<script language=javascript>window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">日期输入有误，请重新输入！......</span>');</script>");
 					else

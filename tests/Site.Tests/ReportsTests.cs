@@ -36,6 +36,13 @@ namespace DataCheck.Tests
 			Assert.Contains("<td>01:00:00</td><td>0.350</td>", s.Html);
 			Assert.Contains("<td>02:00:00</td><td>0.620</td>", s.Html);
 			Assert.DoesNotContain("0.400", s.Html); // 03:00 is past the last hour chosen
+
+			// list mode checks the start and end chosen above: a start hour later than the end hour on a later end day is valid
+			s.Post("left/left_RD.aspx", "Webcalendar1", Day, "Webcalendar2", "2024-03-06", "DropDownList1", "5", "DropDownList2", "2");
+			s.PostBack("left/left_RD.aspx", "RadioButtonList1", "1");
+			s.PostBack("left/left_RD.aspx", "RadioButtonList1", "1", "Dropdownlist4", "7100");
+			s.PostBack("left/left_RD.aspx", "RadioButtonList1", "1", "Webcalendar3", Day, "Dropdownlist5", "1", "Button1", "查询");
+			Assert.Contains("type=1", s.FollowMain());
 		}
 
 		[Fact]
