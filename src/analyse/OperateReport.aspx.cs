@@ -237,7 +237,7 @@ namespace DataCheck.analyse
 				Session["or_sourcedt"] = dt_chart;
 				Session["or_outdt"] = dtOut;
 				Session["or_breakdt"] = dtBreak;
-				Session["or_namedt"] = dt;
+				Session["or_namedt"] = dt.Copy();
 				foreach(DataRow dr in ((DataTable)Session["or_namedt"]).Rows)
 				{
 					dr["measurename"] = dr["measurename"].ToString() + dr["c_unit"].ToString();
@@ -442,7 +442,7 @@ namespace DataCheck.analyse
 				Session["or_sourcedt"] = dt_result;
 				Session["or_outdt"] = new DataTable();
 				Session["or_breakdt"] = new DataTable();
-				Session["or_namedt"] = dt;
+				Session["or_namedt"] = dt.Copy();
 				foreach(DataRow dr in ((DataTable)Session["or_namedt"]).Rows)
 				{
 					dr["measurename"] = dr["measurename"].ToString() + dr["c_unit"].ToString();
