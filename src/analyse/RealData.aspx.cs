@@ -140,11 +140,11 @@ namespace DataCheck.analyse
 				{
 					i=0;
 					int Span=this.comparetime(starttime.Date,starttime);
-					// Span/iCycle is integer division before the cast, so Math.Ceiling has nothing
-					// to round up. With Span 3725 and iCycle 300 this gives 12, and the first slot
-					// is 12*300 = 3600 s after midnight, which is 01:00:00.
-					int start_span=(int)Math.Ceiling((double)(Span/iCycle));
-					DateTime rt=starttime.Date.AddSeconds((int)(Math.Ceiling((double)(Span/iCycle))*iCycle));
+					// The first slot is the first multiple of iCycle after midnight that is not
+					// before starttime. With Span 3725 and iCycle 300 this gives 13, and the first
+					// slot is 13*300 = 3900 s after midnight, which is 01:05:00.
+					int start_span=(int)Math.Ceiling((double)Span/iCycle);
+					DateTime rt=starttime.Date.AddSeconds((int)(Math.Ceiling((double)Span/iCycle)*iCycle));
 					while(rt<=endtime)
 					{
 						DataRow row=viewtable.NewRow();
@@ -161,7 +161,7 @@ namespace DataCheck.analyse
 					while(i<rtabledata.Rows.Count&&rtabledata.Rows.Count>0&&measureid!=rtabledata.Rows[i][3].ToString())
 					{					
 						measureid=rtabledata.Rows[i][3].ToString();
-						rt=starttime.Date.AddSeconds((int)(Math.Ceiling((double)(Span/iCycle))*iCycle));
+						rt=starttime.Date.AddSeconds((int)(Math.Ceiling((double)Span/iCycle)*iCycle));
 						int location=0;
 						while(i<rtabledata.Rows.Count)
 						{
@@ -317,7 +317,7 @@ namespace DataCheck.analyse
 						// Remembers where this terminal's rows begin so that each measure of the
 						// terminal restarts from that row.
 						viewtable_location=viewtable.Rows.Count;
-						DateTime rt=starttime.Date.AddSeconds((int)(Math.Ceiling((double)(Span/coll))*coll));
+						DateTime rt=starttime.Date.AddSeconds((int)(Math.Ceiling((double)Span/coll)*coll));
 						while(rt<=endtime)
 						{
 							DataRow row=viewtable.NewRow();
@@ -330,7 +330,7 @@ namespace DataCheck.analyse
 					
 
 					measureid=rtabledata.Rows[i][3].ToString();
-					DateTime rt1=starttime.Date.AddSeconds((int)(Math.Ceiling((double)(Span/coll))*coll));
+					DateTime rt1=starttime.Date.AddSeconds((int)(Math.Ceiling((double)Span/coll)*coll));
 					int location=viewtable_location;
 					while(i<rtabledata.Rows.Count)
 					{
