@@ -53,11 +53,11 @@ namespace DataCheck.left
 			// widens to 23:59:59.
 			this.DropDownList2.SelectedIndex=23;
 
+				DataBase mydb=null;
 				try
 				{
 					//连接数据库，从表中获取数据
 					string tablename,strcon;
-					DataBase mydb;
 					DataTable dt;
 					strcon=System.Configuration.ConfigurationSettings.AppSettings["DBConn"];
 					
@@ -75,9 +75,6 @@ namespace DataCheck.left
 					this.DropDownList4.DataTextField = "termname";
 					this.DropDownList4.DataValueField = "termid";
 					this.DropDownList4.DataBind();
-
-					mydb.Close_Connection();
-					mydb = null;
 				}
 				catch(Exception ex)
 				{
@@ -86,6 +83,12 @@ namespace DataCheck.left
 					myerror.Add("DataCheck.analyse.left_FR.initpage",ex.ToString());
 					Response.Write("<span style='font-size:9pt;color:red'>运行错误！请与管理员联系！</span>");
 					Response.End();
+				}
+				finally
+				{
+					if(mydb!=null)
+						mydb.Close_Connection();
+					mydb = null;
 				}
 		}
 		#region Web 窗体设计器生成的代码

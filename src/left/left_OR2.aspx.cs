@@ -69,10 +69,10 @@ namespace DataCheck.left
 
 		private void initlist()
 		{  
+			DataBase dba=null;
 			try
 			{
 				//取得连接
-				DataBase dba;
 				DataTable tbl;
 				string conn = System.Configuration.ConfigurationSettings.AppSettings["DBConn"];//数据库连接
 				dba = new DataBase();
@@ -114,9 +114,6 @@ namespace DataCheck.left
 				Dropdownlist6.DataTextField="name";
 				Dropdownlist6.DataValueField="id";
 				Dropdownlist6.DataBind();
-
-				dba.Close_Connection();
-				dba=null; 
 			}
 			catch(Exception ex)
 			{
@@ -128,6 +125,12 @@ namespace DataCheck.left
 				// Response.End stops the page here, so the callers never see a half-filled list.
 				Response.End();
 
+			}
+			finally
+			{
+				if(dba!=null)
+					dba.Close_Connection();
+				dba=null; 
 			}
 		}
 
@@ -521,7 +524,7 @@ namespace DataCheck.left
 		private DataTable get_measure(DataTable termlist,string datatype)
 		{
 			//取得连接
-			DataBase dba;
+			DataBase dba=null;
 			string conn;
 			//临时表
 			DataTable tbl=new DataTable();
@@ -544,10 +547,6 @@ namespace DataCheck.left
 				sql=sql+" where PortID = '"+(datatype==null?null:datatype.Replace("'","''"))+"' and termid in ("+strwhere+")";
 				sql=sql+"order by measureid";
 				tbl=dba.Get_Data(sql);
-
-				dba.Close_Connection();
-				dba=null; 
-				 
 			}
 			catch(Exception ex)
 			{
@@ -557,6 +556,12 @@ namespace DataCheck.left
 				erp.Add("DataCheck.analyse.left_OR.get_measure",ex.ToString());
 				Response.Write("<span style='font-size:9pt;color:red'>运行错误！请与管理员联系！</span>");
 				Response.End();
+			}
+			finally
+			{
+				if(dba!=null)
+					dba.Close_Connection();
+				dba=null; 
 			}
 			return tbl;
 		}

@@ -110,11 +110,11 @@ namespace DataCheck.left
 		//初始化下拉列表
 		private void initlist()
 		{
+			DataBase mydb=null;
 			try
 			{
 				//连接数据库，从表中获取数据
 				string tablename,strcon;
-				DataBase mydb;
 				DataTable dt;
 				strcon=System.Configuration.ConfigurationSettings.AppSettings["DBConn"];
 					
@@ -161,9 +161,6 @@ namespace DataCheck.left
 				this.Dropdownlist6.DataTextField = "name";
 				this.Dropdownlist6.DataValueField = "id";
 				this.Dropdownlist6.DataBind();
-
-				mydb.Close_Connection();
-				mydb = null;
 			}
 			catch(Exception ex)
 			{
@@ -172,6 +169,12 @@ namespace DataCheck.left
 				myerror.Add("DataCheck.analyse.left_RD.initlist",ex.ToString());
 				Response.Write("<span style='font-size:9pt;color:red'>运行错误！请与管理员联系！</span>");
 				Response.End();
+			}
+			finally
+			{
+				if(mydb!=null)
+					mydb.Close_Connection();
+				mydb = null;
 			}
 		}
 		//绑定监测站列表
@@ -514,7 +517,7 @@ namespace DataCheck.left
 		//get the measures
 		private DataTable get_measure(DataTable termlist,string datatype)
 		{
-			DataBase mydb;
+			DataBase mydb=null;
 			string tablename,strcon;
 			DataTable dt=new DataTable();
 			string sql,termids;
@@ -537,9 +540,6 @@ namespace DataCheck.left
 				// right before it to keep the words apart.
 				sql+="order by measureid";
 				dt=mydb.Get_Data(sql);
-
-				mydb.Close_Connection();
-				mydb = null;
 			}
 			catch(Exception ex)
 			{
@@ -548,6 +548,12 @@ namespace DataCheck.left
 				myerror.Add("DataCheck.analyse.left_OR.get_measure",ex.ToString());
 				Response.Write("<span style='font-size:9pt;color:red'>运行错误！请与管理员联系！</span>");
 				Response.End();
+			}
+			finally
+			{
+				if(mydb!=null)
+					mydb.Close_Connection();
+				mydb = null;
 			}
 			return dt;
 		}
