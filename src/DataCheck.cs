@@ -91,11 +91,8 @@ namespace DataCheck
 	{
 		private void Page_Load(object sender, System.EventArgs e)
 		{
-			if(!this.IsPostBack)
-			{
-				if(Session["account"] == null)
-					this.Page.Response.Redirect("login.aspx");
-			}
+			if(Session["account"] == null)
+				this.Page.Response.Redirect("login.aspx");
 		}
 
 		#region Web Form Designer generated code

@@ -10,6 +10,8 @@ namespace DataCheck.Tests
 			var s = new Site();
 			s.Get("default.aspx");
 			Assert.Contains("login.aspx", s.Location);
+			s.PostBack("default.aspx", "__EVENTTARGET", ""); // a postback without a logged-in account
+			Assert.Contains("login.aspx", s.Location);
 
 			s.LogIn("admin", "wrong");
 			Assert.Equal(200, (int)s.Last.StatusCode);
