@@ -29,7 +29,11 @@ using DataCheck.maintainclass;
 		protected string IsNew="false";
 
 		System.Data.DataTable mydt=new System.Data.DataTable();
-		private static DataView dv;
+		private DataView dv
+		{
+			get{return (DataView)Session["dv"];}
+			set{Session["dv"]=value;}
+		}
 		private Hashtable ht;
 		//用来保存Hashtable
 		private void Page_Load(object sender, System.EventArgs e)
@@ -401,7 +405,17 @@ using DataCheck.maintainclass;
 						((TextBox)((TableRow)e.Item).Cells[i].Controls[0]).DataBinding+=new EventHandler(measuresetting.EmptyBox);
 					}
 					break;
+				case System.Web.UI.WebControls.ListItemType.Item:
+				case System.Web.UI.WebControls.ListItemType.AlternatingItem:
+					//列表中不显示密码，只在编辑框中显示
+					((TableRow)e.Item).Cells[4].DataBinding+=new EventHandler(HidePws);
+					break;
 			}
+		}
+
+		private void HidePws(object sender, System.EventArgs e)
+		{
+			((TableCell)sender).Text="******";
 		}
 
 		//判断输入的合理性	

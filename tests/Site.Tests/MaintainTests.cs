@@ -146,12 +146,17 @@ namespace DataCheck.Tests
 		public void W17_EditRenamesTheAccountWithItsRightsAndDeleteRemovesIt()
 		{
 			Users();
+			var o = new Site().LogIn(); // a second administrator, whose page was opened before mt_a came
+			o.Get(SM);
 			Site.Sql("insert into dc_userinfo(UserName,Account,PWS) values('mt甲','mt_a','pa')");
 			Site.Sql("insert into dc_mapping(account,ID) values('mt_a',16),('mt_a',15)");
 			var s = new Site().LogIn();
 			s.Get(SM);
 			var r = Row(s, SM, "mt_a");
+			Assert.DoesNotContain("<td>pa</td>", s.Html); // no password in the list
+			o.PostBack(SM, "btnew", "新增用户");
 			Click(s, SM, r + "$ctl00");
+			Assert.Contains("value=\"mt_a\"", s.Html); // its own row to edit, not one of the other page
 			Assert.Matches("id=\"lbselected\"[^>]*>\\s*<option value=\"15\">测点维护</option>\\s*<option value=\"16\">用户权限</option>", s.Html);
 			string[] row = [r + "$ctl03", "mt甲", r + "$ctl04", "mt_b", r + "$ctl05", "pb"];
 			s.PostBack(SM, [.. row, "lbselected", "16", "tbDel", "<< 删除"]);
