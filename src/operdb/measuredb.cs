@@ -156,12 +156,16 @@ namespace DataCheck.operdb
 			System.Data.SqlClient.SqlCommand cmd = new System.Data.SqlClient.SqlCommand(
 				TermIDQuery,Global.myConnection);
 			cmd.Connection.Open();
-			System.Data.SqlClient.SqlDataReader sqlRdr = cmd.ExecuteReader();
 			string MeaIDList = "";
-			while(sqlRdr.Read())
-				MeaIDList += sqlRdr.GetString(0).Trim() + ",";
-			sqlRdr.Close();
-			cmd.Connection.Close();
+			try{
+				System.Data.SqlClient.SqlDataReader sqlRdr = cmd.ExecuteReader();
+				while(sqlRdr.Read())
+					MeaIDList += sqlRdr.GetString(0).Trim() + ",";
+				sqlRdr.Close();
+			}
+			finally{
+				cmd.Connection.Close();
+			}
 			if(MeaIDList.Length > 0)
 				MeaIDList = MeaIDList.Remove(MeaIDList.Length-1,1);
 			return MeaIDList;

@@ -86,12 +86,16 @@ namespace DataCheck.operdb
 			System.Data.SqlClient.SqlCommand cmd = new System.Data.SqlClient.SqlCommand(
 				strListItem,Global.myConnection);
 			cmd.Connection.Open();
-			System.Data.SqlClient.SqlDataReader sqlRdr = cmd.ExecuteReader();
 			Hashtable hashTable = new Hashtable();
-			while(sqlRdr.Read())
-				hashTable.Add(sqlRdr.GetString(0).Trim().ToString(),sqlRdr.GetInt32(1).ToString().Trim());
-			sqlRdr.Close();
-			cmd.Connection.Close();
+			try{
+				System.Data.SqlClient.SqlDataReader sqlRdr = cmd.ExecuteReader();
+				while(sqlRdr.Read())
+					hashTable.Add(sqlRdr.GetString(0).Trim().ToString(),sqlRdr.GetInt32(1).ToString().Trim());
+				sqlRdr.Close();
+			}
+			finally{
+				cmd.Connection.Close();
+			}
 			return hashTable;
 		}
 
