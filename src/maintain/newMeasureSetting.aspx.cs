@@ -107,6 +107,7 @@ namespace DataCheck.maintain
 			catch
 			{
 				this.RegisterStartupScript("错误","<script>alert('输入数据出错');</script>");
+				return false;
 			}
 			string sqlstr="select Count(*) from measuresetting where measureID ='"
 				+(newmeasureclass.MeasureID==null?"":newmeasureclass.MeasureID.Replace("'","''"))+"'";

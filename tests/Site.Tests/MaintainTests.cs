@@ -70,6 +70,8 @@ namespace DataCheck.Tests
 			var s = new Site().LogIn();
 			s.Post(NM, "ddpMeasureID", "750001", "tbmeaName", "mt重复", "tbGroupID", "1", "tbx", "0", "tby", "0", "Button1", "确定");
 			Assert.Contains("alert('错误：检测量编号已存在')", s.Html);
+			s.Post(NM, "ddpMeasureID", "750002", "tbmeaName", "mt空", "tbGroupID", "1", "tbx", "", "tby", "0", "Button1", "确定");
+			Assert.Null(Site.Sql("select MeasureID from measuresetting where MeasureID='750002'")); // a blank coordinate is refused, not saved as 0
 			s.Post(MS, "tbMeaID", "75000G", "btQuery", "查询");
 			Assert.Contains("alert('查询条件出错')", s.Html);
 			s.Post(MS, "tbMeaID", "750001", "btQuery", "查询");
