@@ -396,6 +396,7 @@ namespace DataCheck.maintain
 			catch
 			{
 				this.Page.RegisterStartupScript("错误","<script>alert('输入数据出错');</script>");
+				return false;
 			}
 			return true;
 		}
