@@ -159,6 +159,9 @@ namespace DataCheck.maintain
 				DataGrid1.DataSource=myDataView;
 				// A fresh binding always leaves edit mode.
 				DataGrid1.EditItemIndex=-1;
+				// Fewer rows than before: the page shown is at most the last one they fill.
+				if(DataGrid1.CurrentPageIndex>(myDataView.Count-1)/DataGrid1.PageSize)
+					DataGrid1.CurrentPageIndex=(myDataView.Count-1)/DataGrid1.PageSize;
 				DataGrid1.DataBind();
 			}
 		}

@@ -74,7 +74,10 @@ namespace DataCheck.Tests
 			Assert.Null(Site.Sql("select MeasureID from measuresetting where MeasureID='750002'")); // a blank coordinate is refused, not saved as 0
 			s.Post(MS, "tbMeaID", "75000G", "btQuery", "查询");
 			Assert.Contains("alert('查询条件出错')", s.Html);
-			s.Post(MS, "tbMeaID", "750001", "btQuery", "查询");
+			Site.Sql("insert into measuresetting(MeasureID,MeasureName,GroupID) values('750010','mt页','1'),('750011','mt页','1'),('750012','mt页','1'),('750013','mt页','1'),('750014','mt页','1'),('750015','mt页','1'),('750016','mt页','1'),('750017','mt页','1'),('750018','mt页','1'),('750019','mt页','1'),('750020','mt页','1')");
+			s.Post(MS, "tbMeaName", "mt页", "btQuery", "查询");
+			Row(s, MS, "750020"); // on page 2
+			s.PostBack(MS, "tbMeaID", "750001", "btQuery", "查询"); // one page only
 			var r = Row(s, MS, "750001");
 			Click(s, MS, r + "$ctl00");
 			Click(s, MS, r + "$ctl00", r + "$ctl06", "40000", r + "$ctl07", "0");
