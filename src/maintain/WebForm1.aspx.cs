@@ -263,8 +263,14 @@ namespace DataCheck.maintain
 				else
 				{
 					//重新加载数据库并返回原界面
-					string queMeaID=((DataCheck.maintainclass.measureclass)Session["newmeasure"]).MeasureID;
-					string queMeaName=((DataCheck.maintainclass.measureclass)Session["newmeasure"]).MeasureName;
+					// Reloads with the last search; with none saved, with the edited record's id and name.
+					string queMeaID=(string)Session["queMeaID"];
+					string queMeaName=(string)Session["queMeaName"];
+					if((queMeaID==null)||(queMeaName==null))
+					{
+						queMeaID=newmeasure.MeasureID;
+						queMeaName=newmeasure.MeasureName;
+					}
 					if((queMeaID=="")&&(queMeaName==""))
 						myDataTable=measuredb.DisplayAll();
 					else

@@ -97,6 +97,9 @@ namespace DataCheck.Tests
 			s.Post(MS, "tbMeaName", "mt点", "btQuery", "查询");
 			string a = Row(s, MS, "750001"), b = Row(s, MS, "750002");
 			Click(s, MS, a + "$ctl00");
+			Click(s, MS, a + "$ctl00"); // 更新 as it is
+			Assert.Contains("<td>750002</td>", s.Html); // the search shown again, not the edited row alone
+			Click(s, MS, a + "$ctl00");
 			Click(s, MS, a + "$ctl02"); // 删除 beside 更新/取消
 			Assert.DoesNotContain("back();", s.Html);
 			Click(s, MS, a + "$ctl01"); // 取消
