@@ -143,8 +143,8 @@ namespace DataCheck.operdb
 		}
 
 		/// <summary>
-		/// Values are trimmed for the user row but the untrimmed account is used for mappings, so
-		/// surrounding spaces make the two differ. A null name, account or password throws at Trim.
+		/// Values are trimmed for the user row and the account also for its mappings. A null name,
+		/// account or password throws at Trim.
 		/// </summary>
 		public static bool AddNew(mtclass argNew, Int32[] numRight)
 		{
@@ -157,7 +157,7 @@ namespace DataCheck.operdb
 			for (i=0;i<numRight.Length;i++)
 			{
 				strtemp = "insert into DC_Mapping (account, ID) Values(@Account, @ID)";
-				if(!execute(strtemp, Param("@Account",argNew.account), Param("@ID",numRight[i]))) return false;
+				if(!execute(strtemp, Param("@Account",argNew.account.Trim()), Param("@ID",numRight[i]))) return false;
 			}
 			return true;
 		}
