@@ -80,9 +80,6 @@ namespace DataCheck
 				if(isright)
 					Session["IsAlertCurrent"]=uc.IsAlertCurrent(account);
 			
-				db.Close_Connection();
-				db=null;
-
 			}
 			catch(Exception err)
 			{
@@ -90,6 +87,11 @@ namespace DataCheck
 				errpro.Add("DataCheck.login.usercheck()",err.ToString());
 				Response.Write("<span style='font-size:9pt;color:red'>运行错误！请与管理员联系！</span>");
 				Response.End();
+			}
+			finally
+			{
+				db.Close_Connection();
+				db=null;
 			}
 			return isright;
 		}

@@ -81,9 +81,15 @@ namespace DataCheck
 				db.Create_Connection(cnstr);
 				uc=new UserCheck();
 				uc.DB=db;
-				dtright=uc.GetRightItems(Session["account"].ToString());
-				dtall=uc.GetAllItems();
-				db.Close_Connection();
+				try
+				{
+					dtright=uc.GetRightItems(Session["account"].ToString());
+					dtall=uc.GetAllItems();
+				}
+				finally
+				{
+					db.Close_Connection();
+				}
 				db=null;
 
 				if(dtall.Rows.Count==0)
