@@ -204,9 +204,9 @@ using DataCheck.maintainclass;
 				this.RegisterStartupScript("错误","<script>alert('数据库操作失败');</script>");
 			else
 			{
-				if(e.Item.ItemIndex==0&&DataGrid1.CurrentPageIndex>0)
+				if(e.Item.ItemIndex==0&&DataGrid1.CurrentPageIndex>0&&DataGrid1.Items.Count==1)
 				{
-					//该页第一行被删除,对于当前页应该调整
+					//该页唯一的一行被删除,对于当前页应该调整
 					DataGrid1.CurrentPageIndex-=1;
 				}
 				init();
