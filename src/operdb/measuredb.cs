@@ -31,9 +31,8 @@ namespace DataCheck.operdb
 				"GPS_Y AS GPS坐标Y FROM MeasureSetting Where ";
 			DataTable dt;
 			SqlParameter[] parms;
-			// The empty checks come before the null checks, and a null name falls to the else
-			// branch, where meaName=="" is false, so the query filters by name with an empty
-			// string.
+			// The empty checks come before the null checks; in the else branch a null name counts
+			// as empty, so the query filters by the ID.
 			if(meaID != "" && meaName !="" && meaID != null && meaName !=null)
 			{
 				sqlSentence = sqlSentence + "measureID = @MeasureID and " + 
@@ -44,7 +43,7 @@ namespace DataCheck.operdb
 			{
 				// When both are empty, the query filters by an empty ID and usually returns no
 				// rows.
-				if(meaName =="")
+				if(meaName =="" || meaName==null)
 				{
 					sqlSentence = sqlSentence + "measureID = @MeasureID";
 					parms = new SqlParameter[] { Param("@MeasureID", meaID) };
