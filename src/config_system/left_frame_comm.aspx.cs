@@ -29,20 +29,20 @@ namespace DataCheck.config_system
 		#region Web 窗体设计器生成的代码
 		private void Page_Load(object sender, System.EventArgs e)
 		{
+			if (Session["db_comm"]==null)
+			{
+				db_comm mydbcomm=new db_comm();
+				Session["db_comm"]=mydbcomm;
+			}
+			if (Session["deal_comm"]==null)
+			{
+				deal_comm mydealcomm=new deal_comm((db_comm)Session["db_comm"]);
+				Session["deal_comm"]=mydealcomm;
+			}
+			// Session objects are created on every request that lacks them, post backs included,
+			// so each handler finds Session["deal_comm"] set even after the session ended.
 			if(!Page.IsPostBack)
 			{
-				if (Session["db_comm"]==null)
-				{
-					db_comm mydbcomm=new db_comm();
-					Session["db_comm"]=mydbcomm;
-				}
-				if (Session["deal_comm"]==null)
-				{
-					deal_comm mydealcomm=new deal_comm((db_comm)Session["db_comm"]);
-					Session["deal_comm"]=mydealcomm;
-				}
-				// Session objects are created on first load only and reused by every later
-				// handler, so each handler assumes Session["deal_comm"] is already set.
 				dgComm.DataSource=((deal_comm)Session["deal_comm"]).get_id_and_name();
 				dgComm.DataBind();
 

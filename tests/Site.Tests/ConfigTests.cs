@@ -89,6 +89,9 @@ namespace DataCheck.Tests
 			Rows();
 			var s = new Site();
 			s.Get(L);
+			var late = new Site { Html = s.Html }; // its session ended before the post back
+			late.PostBack(L, "__EVENTTARGET", "del_comm", "hidden_comm", "76");
+			Assert.Contains("下有终端，不能删除", late.Html);
 			s.PostBack(L, "__EVENTTARGET", "del_comm", "hidden_comm", "76");
 			Assert.Contains("下有终端，不能删除", s.Html);
 			Assert.Contains("<td>76</td>", s.Html);
