@@ -253,8 +253,10 @@ namespace DataCheck.config_system
 			ddltranstype.SelectedIndex=mystructterm.transtype;
 			try
 			{
-				// FindByValue returns null for an unknown region. The resulting exception is
-				// swallowed, and the region list keeps its earlier selection.
+				// The earlier selection is cleared first, as a DropDownList with two selected items
+				// fails when it renders. FindByValue returns null for an unknown region; the
+				// resulting exception is swallowed and no region stays marked.
+				ddlRegion.SelectedIndex=-1;
 				ddlRegion.Items.FindByValue(mystructterm.regionid.ToString()).Selected =true;
 			}
 			catch

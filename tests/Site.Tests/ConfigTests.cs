@@ -118,15 +118,21 @@ namespace DataCheck.Tests
 		public void W18_UsedMobileNumberAndRepeatedPortsAreRefused()
 		{
 			Rows();
+			Site.Sql("delete from region where ID=760");
+			Site.Sql("insert into region(ID,Name,SRC) values(760,'cf区','shmap.gif')");
+			Site.Sql("update terminalsetting set RegionID=760 where TermID='7601'");
 			var s = new Site();
 			s.Get(T);
 			s.PostBack(T, "__EVENTTARGET", "btbycommid", "Hidden_comm", "76");
-			s.PostBack(T, "__EVENTTARGET", "btDisplay", "hidden_term", "7601");
+			s.PostBack(T, "__EVENTTARGET", "btDisplay", "hidden_term", "7600");
+			s.PostBack(T, "__EVENTTARGET", "btDisplay", "hidden_term", "7601", "ddlRegion", "1");
+			Assert.Contains("selected=\"selected\" value=\"760\"", s.Html);
 			s.PostBack(T, "__EVENTTARGET", "is_edit");
 			s.PostBack(T, "__EVENTTARGET", "bt_is_save", "tbmobileno", "13900007600");
 			Assert.Contains("数据库未能修改", s.Html);
 			s.PostBack(T, "__EVENTTARGET", "bt_is_save", "tbmobileno", "13900007602");
 			Assert.Contains("new_add_term('7601')", s.Html);
+			Site.Sql("delete from region where ID=760");
 
 			s.Get(M);
 			s.PostBack(M, "__EVENTTARGET", "btbytermid", "hidden_term", "7600");
