@@ -280,9 +280,8 @@ namespace DataCheck.config_system
         /// <returns></returns>
         public  bool CheckOpenTime(string str)
         {
-            // Character classes like [0-23] match single characters, so the alternatives with
-            // \d{2} and the empty branch decide the match.
-            System. Text.RegularExpressions.Regex myr = new  System.Text.RegularExpressions.Regex("^([0-23]{2}|\\d{2})([0-59]{2}||\\d{2})$");
+            // Hours 00 to 23, then minutes 00 to 59.
+            System. Text.RegularExpressions.Regex myr = new  System.Text.RegularExpressions.Regex("^([01]\\d|2[0-3])[0-5]\\d$");
             return myr.IsMatch(str);
         }
         /// <summary>

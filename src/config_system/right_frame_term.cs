@@ -423,13 +423,13 @@ namespace DataCheck.config_system
 				mystructterm.InstallLoca=tbloca.Text.Trim();
 				mystructterm.InstallDate=tbdate.Text.Trim();
 				mystructterm.InstallAddr=tbaddr.Text.Trim();
-				mystructterm.Anol=int.Parse(tbanol.Text.Trim());
-				mystructterm.Digi=int.Parse(tbdigi.Text.Trim());
+				mystructterm.Anol=(tbanol.Text.Trim()=="")?0:int.Parse(tbanol.Text.Trim());
+				mystructterm.Digi=(tbdigi.Text.Trim()=="")?0:int.Parse(tbdigi.Text.Trim());
 				int istrue=(ddlopen.SelectedItem.Value=="0")?0:1;
 				mystructterm.IsOpen=(istrue==0)?false:true;
 				mystructterm.CollCycle=int.Parse(tbcoll.Text.Trim());
 				mystructterm.SaveCycle=int.Parse(tbsave.Text.Trim());
-				mystructterm.SendCycle=int.Parse(tbsend.Text.Trim());
+				mystructterm.SendCycle=(tbsend.Text.Trim()=="")?0:int.Parse(tbsend.Text.Trim());
 				mystructterm.OpenTime_1=tbopen1.Text.Trim();
 				mystructterm.OpenTime_2=tbopen2.Text.Trim();
 				mystructterm.OpenTime_3=tbopen3.Text.Trim();
@@ -600,7 +600,7 @@ namespace DataCheck.config_system
 			}
 			if ((!myapp.check_string_is_int(send)
 				^myapp.check_string_length_equal_zero(send)) 
-				&& !myapp.string_larger_int(send,30)) 
+				|| (!myapp.check_string_length_equal_zero(send) && !myapp.string_larger_int(send,30))) 
 			{
 				this.Page.RegisterStartupScript("错误","<script>alert('错误：上报周期错误，要 >= 30秒,可以为空');</script>");
 				return false;

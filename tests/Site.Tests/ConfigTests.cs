@@ -130,8 +130,16 @@ namespace DataCheck.Tests
 			s.PostBack(T, "__EVENTTARGET", "is_edit");
 			s.PostBack(T, "__EVENTTARGET", "bt_is_save", "tbmobileno", "13900007600");
 			Assert.Contains("数据库未能修改", s.Html);
-			s.PostBack(T, "__EVENTTARGET", "bt_is_save", "tbmobileno", "13900007602");
+			s.PostBack(T, "__EVENTTARGET", "bt_is_save", "tbmobileno", "13900007602", "tbsend", "10");
+			Assert.Contains("上报周期错误", s.Html);
+			foreach (string time in new[] { "2500", "0960", "12" })
+			{
+				s.PostBack(T, "__EVENTTARGET", "bt_is_save", "tbsend", "60", "tbopen1", time);
+				Assert.Contains("第一次开机时间格式", s.Html);
+			}
+			s.PostBack(T, "__EVENTTARGET", "bt_is_save", "tbopen1", "2359", "tbanol", "", "tbdigi", "", "tbsend", ""); // may be empty
 			Assert.Contains("new_add_term('7601')", s.Html);
+			Assert.Equal("0 0 0 2359", Site.Sql("select concat_ws(' ',I_Anol,I_Digi,SendCycle,OpenTime1) from terminalsetting where TermID='7601'"));
 			Site.Sql("delete from region where ID=760");
 
 			s.Get(M);
