@@ -313,9 +313,9 @@ namespace DataCheck.config_system
              
                 try
                 {
-                    // The first character is weighted 16^0, so digits are read least significant
-                    // first: "1A" gives 1 + 10*16 = 161.
-                    dec += Uri.FromHex(ch[i]) * Convert.ToInt64(Math.Pow(16, i));
+                    // The last character is weighted 16^0, so digits are read most significant
+                    // first: "1A" gives 1*16 + 10 = 26.
+                    dec += Uri.FromHex(ch[i]) * Convert.ToInt64(Math.Pow(16, ch.Length - 1 - i));
                 }
                 catch
                 {   return -1; 
