@@ -66,11 +66,17 @@ namespace DataCheck.config_system
 
             //创建一个连接命令对象
             SqlCommand myCommand = new SqlCommand(strcommand, myConnection);
-            // If ExecuteNonQuery throws, Close below is skipped.
-            myConnection.Open();
-            int result = myCommand.ExecuteNonQuery();
-            myConnection.Close();
-            return result;
+            // If ExecuteNonQuery throws, the finally still closes the connection.
+            try
+            {
+                myConnection.Open();
+                int result = myCommand.ExecuteNonQuery();
+                return result;
+            }
+            finally
+            {
+                myConnection.Close();
+            }
         }
         /// <summary>
         /// 返回结果集为id和name的Datatable
@@ -285,11 +291,17 @@ namespace DataCheck.config_system
             //创建SQL命令对象
             is_open(myConnection);
             SqlCommand myCommand = new SqlCommand(strcommand, myConnection);
-            myConnection.Open();
-            // Throws if the query returns null or a non-int value.
-            int num = (int)myCommand.ExecuteScalar();
-            myConnection.Close();
-            return num;
+            try
+            {
+                myConnection.Open();
+                // Throws if the query returns null or a non-int value; the finally still closes.
+                int num = (int)myCommand.ExecuteScalar();
+                return num;
+            }
+            finally
+            {
+                myConnection.Close();
+            }
         }
         /// <summary>
         /// 删除modem时，删除其相关的server
