@@ -370,6 +370,7 @@ namespace DataCheck.config_system
             }
             catch (SqlException se)
             {
+                return false;
             }
             finally
             {
