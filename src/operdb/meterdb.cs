@@ -31,12 +31,18 @@ namespace DataCheck.operdb
 			if(cmd.Connection.State ==System.Data.ConnectionState.Open)
 				cmd.Connection.Close();
 			cmd.Connection.Open();
-			System.Data.SqlClient.SqlDataReader sqlRdr = cmd.ExecuteReader();
+			System.Data.SqlClient.SqlDataReader sqlRdr = null;
 			string CommIDList = "";
-			while(sqlRdr.Read())
-				CommIDList += sqlRdr.GetString(0).Trim() + ",";
-			sqlRdr.Close();
-			cmd.Connection.Close();
+			try{
+				sqlRdr = cmd.ExecuteReader();
+				while(sqlRdr.Read())
+					CommIDList += sqlRdr.GetString(0).Trim() + ",";
+			}
+			finally{
+				if(sqlRdr != null)
+					sqlRdr.Close();
+				cmd.Connection.Close();
+			}
 			if(CommIDList.Length > 0)
 				CommIDList = CommIDList.Remove(CommIDList.Length-1,1);
 			return CommIDList;
@@ -53,17 +59,23 @@ namespace DataCheck.operdb
 			if(cmd.Connection.State ==System.Data.ConnectionState.Open)
 				cmd.Connection.Close();
 			cmd.Connection.Open();
-			System.Data.SqlClient.SqlDataReader sqlRdr = cmd.ExecuteReader();
+			System.Data.SqlClient.SqlDataReader sqlRdr = null;
 			string TermIDList = "";
-			while(sqlRdr.Read())
-			{
-				TermIDList += sqlRdr.GetString(1).Trim();
-				TermIDList += "-";
-				TermIDList += sqlRdr.GetString(0).Trim();
-				TermIDList += ",";
+			try{
+				sqlRdr = cmd.ExecuteReader();
+				while(sqlRdr.Read())
+				{
+					TermIDList += sqlRdr.GetString(1).Trim();
+					TermIDList += "-";
+					TermIDList += sqlRdr.GetString(0).Trim();
+					TermIDList += ",";
+				}
 			}
-			sqlRdr.Close();
-			cmd.Connection.Close();
+			finally{
+				if(sqlRdr != null)
+					sqlRdr.Close();
+				cmd.Connection.Close();
+			}
 			if(TermIDList.Length > 0)
 				TermIDList = TermIDList.Remove(TermIDList.Length-1,1);
 			return TermIDList;
