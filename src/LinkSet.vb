@@ -194,6 +194,12 @@ Public Class LinkSet
         Dim urlmsg As String
         Dim cb As MyComboBox
 
+        If ListCombo.SelectedIndex < 1 Then
+            urlmsg = "サイトが未選択です" & vbCr & "一覧から選択したうえ編集ボタンを再び押してください"
+            MessageBox.Show(urlmsg, "サイト未選択")
+            Exit Sub
+        End If
+
         If SiteText.Text = "" Then
             urlmsg = "サイト名が未記入です" & vbCr & "確認したうえ登録ボタンを再び押してください"
             MessageBox.Show(urlmsg, "サイト名未入力")
@@ -278,6 +284,12 @@ Public Class LinkSet
 
         ' Delete requires the same filled fields as add. After any save clears the form, an entry
         ' must be picked again before deleting.
+        If ListCombo.SelectedIndex < 1 Then
+            urlmsg = "サイトが未選択です" & vbCr & "一覧から選択したうえ削除ボタンを再び押してください"
+            MessageBox.Show(urlmsg, "サイト未選択")
+            Exit Sub
+        End If
+
         If SiteText.Text = "" Then
             urlmsg = "サイト名が未記入です" & vbCr & "確認したうえ登録ボタンを再び押してください"
             MessageBox.Show(urlmsg, "サイト名未入力")

@@ -112,6 +112,22 @@ Public Class InventoryTests
                 Assert.Equal(0, m_DBData.HPUse(n + 1))
                 Assert.Equal(m_DBData.HPID(n), m_DBData.Use_flg)
 
+                ' With 新規作成 shown (after a save, or picked), edit and delete refuse: no site is chosen.
+                Dim refusals As New List(Of String)
+                For Each b As Button In {f.EditBtn, f.DelBtn}
+                    f.ListCombo.SelectedIndex = 0
+                    f.SiteText.Text = "new one"
+                    f.URLText.Text = "http://127.0.0.1/new"
+                    f.Use2Radio.Checked = True
+                    WithDialogs(Sub(d)
+                                    refusals.Add(d.Text)
+                                    d.Close()
+                                End Sub, Sub() b.PerformClick())
+                Next
+                Assert.Equal({"サイト未選択", "サイト未選択"}, refusals)
+                Assert.Equal("ip check 2", m_DBData.HPName(n))
+                Assert.Equal(n + 2, m_DBData.IDCount)
+
                 Dim dc As New DataCheckClass
                 dc.DCheck_Load(3)
                 Assert.Equal("198.51.100.23", m_DCheckData.GlobalIPAdressText)
