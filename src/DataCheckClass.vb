@@ -397,8 +397,8 @@ Public Class DataCheckClass
                     Dim sCount As Integer = 0
                     For Each objItem In colItems
                         Try
-                            If Not IsDBNull(objItem.objJob.Name) Then '登録されているバッチジョブ名取得
-                                m_DCheckData.ApplicationList1(sCount) = objItem.objJob.Name
+                            If Not IsDBNull(objItem.Name) Then '登録されているバッチジョブ名取得
+                                m_DCheckData.ApplicationList1(sCount) = objItem.Name
                                 sCount += 1
                             End If
                         Catch
