@@ -526,6 +526,7 @@ Public Class DataCheckClass
                             m_DCheckData.InstallList(0) = "取得不可能"
                         End Try
                     Next
+                    key.Close()
 
                 End If
 
