@@ -10,7 +10,7 @@ Public Class Help
     End Sub
 
     Private Sub Help_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
-        Me.Close()
+        If Not Me.Disposing Then Me.Close()
     End Sub
 End Class
 End Namespace
