@@ -136,11 +136,11 @@ Public Class FileClass
                 '書き込みに使用した Stream を閉じる
                 writeStream.Close()
 
+                strMessage = "テキストファイルへの保存が完了しました" + Chr(13) + "ご確認ください"
+
+                MessageBox.Show(strMessage, "出力完了")
+
             End If
-
-            strMessage = "テキストファイルへの保存が完了しました" + Chr(13) + "ご確認ください"
-
-            MessageBox.Show(strMessage, "出力完了")
 
         End If
 
