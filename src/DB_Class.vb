@@ -399,11 +399,16 @@ Public Class DB_Class
 
 
         BeginTransaction()
-        ' As in Edit_DCheckDB, a site added in use takes the flag from all the others first.
-        If sHP_Use = 1 Then ExecuteSql("update 管理データ set 使用フラグ = 0")
-        ' The values follow the column order named in the insert.
-        ExecuteSqlParams(sqlString, sHP_Name, sHP_URL, sHP_Use, sHP_del)
-        CommitTransaction()
+        Try
+            ' As in Edit_DCheckDB, a site added in use takes the flag from all the others first.
+            If sHP_Use = 1 Then ExecuteSql("update 管理データ set 使用フラグ = 0")
+            ' The values follow the column order named in the insert.
+            ExecuteSqlParams(sqlString, sHP_Name, sHP_URL, sHP_Use, sHP_del)
+            CommitTransaction()
+        Catch ex As Exception
+            RollbackTransaction()
+            Throw
+        End Try
 
 
         ReDim m_DBData.HPID(500)
@@ -496,9 +501,14 @@ Public Class DB_Class
                              & "削除フラグ = ? where ID = " & sID & ""
 
         BeginTransaction()
-        ' The four values fill the four ? marks; ID is already part of the SQL text.
-        ExecuteSqlParams(sqlString, sHP_Name, sHP_URL, sHP_Use, sHP_del)
-        CommitTransaction()
+        Try
+            ' The four values fill the four ? marks; ID is already part of the SQL text.
+            ExecuteSqlParams(sqlString, sHP_Name, sHP_URL, sHP_Use, sHP_del)
+            CommitTransaction()
+        Catch ex As Exception
+            RollbackTransaction()
+            Throw
+        End Try
 
 
         ' Clearing the flag on every other row leaves at most one site marked in use, so Use_flg
@@ -508,8 +518,13 @@ Public Class DB_Class
             sqlString = "update 管理データ set 使用フラグ = 0 where ID <> " & sID & ""
             ' This runs in its own transaction after the first commit.
             BeginTransaction()
-            ExecuteSql(sqlString)
-            CommitTransaction()
+            Try
+                ExecuteSql(sqlString)
+                CommitTransaction()
+            Catch ex As Exception
+                RollbackTransaction()
+                Throw
+            End Try
 
         End If
 
@@ -596,8 +611,13 @@ Public Class DB_Class
                              & "プリンタフォントフラグ = '" & m_DBUseData.PrinterFont_flg & "' where ID = " & m_DBUseData.ID_flg & ""
 
         BeginTransaction()
-        ExecuteSql(sqlString)
-        CommitTransaction()
+        Try
+            ExecuteSql(sqlString)
+            CommitTransaction()
+        Catch ex As Exception
+            RollbackTransaction()
+            Throw
+        End Try
 
         _class = Nothing
 
@@ -634,8 +654,13 @@ Public Class DB_Class
         sqlString = "update 管理データ set 削除フラグ = 1 where ID = " & sID & ""
 
         BeginTransaction()
-        ExecuteSql(sqlString)
-        CommitTransaction()
+        Try
+            ExecuteSql(sqlString)
+            CommitTransaction()
+        Catch ex As Exception
+            RollbackTransaction()
+            Throw
+        End Try
 
 
         m_DBData.IDCount = 0
@@ -730,8 +755,13 @@ Public Class DB_Class
         sqlString = "delete from 管理データ where ID = " & sID & ""
 
         BeginTransaction()
-        ExecuteSql(sqlString)
-        CommitTransaction()
+        Try
+            ExecuteSql(sqlString)
+            CommitTransaction()
+        Catch ex As Exception
+            RollbackTransaction()
+            Throw
+        End Try
 
 
         m_DBData.IDCount = 0
