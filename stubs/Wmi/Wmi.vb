@@ -95,7 +95,11 @@ Public Class SWbemServices
                 Next
             Case "win32_process"
                 For Each p As Process In Process.GetProcesses()
-                    items.Add(New Win32_Process With {.Description = p.ProcessName})
+                    Try
+                        items.Add(New Win32_Process With {.Description = p.ProcessName})
+                    Catch ex As Exception
+                        ' The process ended after it was listed.
+                    End Try
                 Next
             Case "win32_scheduledjob"
                 ' No jobs are scheduled through WMI on this machine.
