@@ -121,8 +121,9 @@ namespace DataCheck.system
 			//创建检测量列表，并显示
 			DataTable dtMet = myCommdb.get_Meter(Request.QueryString["TermID"].ToString());
 			// The grid's rows are kept in Session so the View command can map a row index back to
-			// the same data; this must be refreshed whenever the grid is rebound.
-			Session["Setting_dtMeter"] = dtMet;
+			// the same data; this must be refreshed whenever the grid is rebound. The key holds the
+			// terminal, so pages of two terminals open at once keep their own rows.
+			Session["Setting_dtMeter" + Request.QueryString["TermID"]] = dtMet;
 			dgMeter.DataSource = dtMet;
 			dgMeter.DataBind();
 		}
@@ -167,10 +168,10 @@ namespace DataCheck.system
 			if(e.CommandName == "View")
 			{
 				//检测量信息
-				DataTable dt = (DataTable)Session["Setting_dtMeter"];
+				DataTable dt = (DataTable)Session["Setting_dtMeter" + Request.QueryString["TermID"]];
 				// The measure ID is held in Session, not in a field, because only Session survives
 				// until the later Save postback.
-				Session["Setting_Meter_MeasureID"] = dt.Rows[e.Item.ItemIndex]["MeasureID"].ToString();
+				Session["Setting_Meter_MeasureID" + Request.QueryString["TermID"]] = dt.Rows[e.Item.ItemIndex]["MeasureID"].ToString();
 				lbMeaID.Text = dt.Rows[e.Item.ItemIndex]["MeasureID"].ToString();
 				tbMeaNam.Text = dt.Rows[e.Item.ItemIndex]["MeasureName"].ToString();
 				tbUni.Text = dt.Rows[e.Item.ItemIndex]["C_Unit"].ToString();
@@ -210,7 +211,7 @@ namespace DataCheck.system
 			if(!this.Check())return;
 			structmeter meter = new structmeter();
 			// Save only edits the row last opened with View; btSave is enabled only after View.
-			meter.MeasureID = (string)Session["Setting_Meter_MeasureID"];
+			meter.MeasureID = (string)Session["Setting_Meter_MeasureID" + Request.QueryString["TermID"]];
 			meter.MeasureName = tbMeaNam.Text.Trim();
 			meter.C_Unit = tbUni.Text.Trim();
 			meter.N_Range = Convert.ToDecimal(tbRange.Text.Trim());
@@ -230,7 +231,7 @@ namespace DataCheck.system
 			if(myCommdb.modify_meter(meter))
 			{
 				DataTable dt = myCommdb.get_Meter(Request.QueryString["TermID"].ToString());
-				Session["Setting_dtMeter"] = dt;
+				Session["Setting_dtMeter" + Request.QueryString["TermID"]] = dt;
 				dgMeter.DataSource = dt;
 				dgMeter.DataBind();
 				saved_state();

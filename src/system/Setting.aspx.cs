@@ -1148,7 +1148,7 @@ namespace DataCheck.system
 			else
 			{	
 				DataTable dtTerm = (DataTable) Session["Setting_dtTerm"];
-				dtTerm.Rows.Clear();
+				if(dtTerm != null)dtTerm.Rows.Clear();
 				Session["Setting_dtTerm"] = dtTerm;
 			}
 			//保存处于增加状态--false:未增加状态 true:已增加状态

@@ -160,13 +160,30 @@ namespace DataCheck.Tests
 			Clean();
 			var s = new Site();
 			s.Get("system/Setting.aspx?type=top");
-			s.PostBack("system/Setting.aspx", "btAddComm", "确认增加", "tbCommNum", "1");
-			s.PostBack("system/Setting.aspx", "btSaveComm", "保存", "dgComm$ctl01$ctl00", "cf主机", "dgComm$ctl01$ctl01", "13900007600");
+			s.PostBack("system/Setting.aspx", "btAddComm", "确认增加", "tbCommNum", "2");
+			s.PostBack("system/Setting.aspx", "btSaveComm", "保存", "dgComm$ctl01$ctl00", "cf主机", "dgComm$ctl01$ctl01", "13900007600",
+				"dgComm$ctl02$ctl00", "cf主机二", "dgComm$ctl02$ctl01", "13900007609"); // the second row is an alternating item
+			Assert.Contains("cf主机二", s.Html);
 			s.PostBack("system/Setting.aspx", "__EVENTTARGET", "dgComm$ctl01$ctl07"); // 增加终端
 			s.PostBack("system/Setting.aspx", "btAddLog", "确认增加", "tbLogNum", "2", "ddlLogType", "DL01");
 			s.PostBack("system/Setting.aspx", "btSaveLog", "保存", "dgTerm$ctl01$ctl00", "cf测站", "dgTerm$ctl01$ctl01", "东路", "dgTerm$ctl01$ctl02", "13900007601",
 				"dgTerm$ctl02$ctl00", "cf测站二", "dgTerm$ctl02$ctl01", "西路", "dgTerm$ctl02$ctl02", "13900007602");
-			Assert.Equal(2, Regex.Matches(s.Html, "MeterDetails.aspx\\?TermID=").Count);
+			MatchCollection terms = Regex.Matches(s.Html, "MeterDetails.aspx\\?TermID=(\\d+)");
+			Assert.Equal(2, terms.Count);
+			string a = "system/MeterDetails.aspx?TermID=" + terms[0].Groups[1].Value, b = "system/MeterDetails.aspx?TermID=" + terms[1].Groups[1].Value;
+			Site.Sql("insert into metersetting(MeasureID,MeasureName,TermID,PortID) values('760001','cf甲压力',@p0,'01'),('760101','cf乙压力',@p1,'01')",
+				terms[0].Groups[1].Value, terms[1].Groups[1].Value);
+			string pageA = s.Get(a);
+			s.Get(b); // the second terminal in another tab
+			s.Html = pageA;
+			s.PostBack(a, "__EVENTTARGET", "dgMeter$ctl01$ctl00"); // 修改
+			Assert.Equal("760001", Val(s, "lbMeaID"));
+			s.Get("system/Setting.aspx?type=top"); // the top link clears the terminal table
+			s.Html = pageA;
+			s.PostBack(a, "btBack", "返回");
+			s.Get("system/Setting.aspx");
+			s.PostBack("system/Setting.aspx", "btBacktoComm", "返回通讯主机配置");
+			Assert.Equal(HttpStatusCode.OK, s.Last.StatusCode);
 
 			s.Get("system/inquery.aspx");
 			s.PostBack("system/inquery.aspx", "__EVENTTARGET", "ddpQuery", "ddpQuery", "Term");
