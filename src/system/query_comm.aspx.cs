@@ -243,6 +243,8 @@ namespace DataCheck.system
 					return false;
 				}
 			}
+			else
+				tbSpeed.Text = "0";//保证为数据库输入
 
 			//检验扫描周期
 			if (myReceiveCycle.Length > 9)
@@ -256,8 +258,7 @@ namespace DataCheck.system
 				try
 				{
 			
-					// Cycle is only tested for being decimal, and empty input is allowed;
-					// btSave_Click still passes empty speed or cycle to Convert.ToDecimal.
+					// Cycle is only tested for being decimal; an empty speed or cycle is saved as 0.
 					decimal myReceiveCycle_de = Convert.ToDecimal(myReceiveCycle);
 
 				}
@@ -267,6 +268,8 @@ namespace DataCheck.system
 					return false;
 				}
 			}
+			else
+				tbCycle.Text = "0";
 
 				
 			//检验备注
@@ -315,8 +318,8 @@ namespace DataCheck.system
 					dgComm.DataSource=dt;
 					dgComm.DataBind();
 					clear_dgComm();
-					// Save is left as it was after a delete, while the ID box is cleared.
 					btDel.Enabled=false;
+					btSave.Enabled=false;
 					Page.RegisterStartupScript("del ok","<script>alert('删除成功！')</script>");
 				
 				}

@@ -210,6 +210,9 @@ namespace DataCheck.Tests
 			s.PostBack(Q, "btSave", "保存", "tbName", "cf主机二");
 			Assert.Contains("<td>76</td><td>cf主机二</td>", s.Html);
 			Assert.Equal("", Site.Sql("select Note from commsetting where CommID='76'")); // the empty note left as it was
+			s.PostBack(Q, "__EVENTTARGET", "dgComm$ctl01$ctl00");
+			s.PostBack(Q, "btSave", "保存", "tbSpeed", "", "tbCycle", "");
+			Assert.Contains("修改成功", s.Html);
 
 			const string QM = "system/query_meter.aspx?TermID=7601";
 			s.Get(QM);
