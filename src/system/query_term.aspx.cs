@@ -109,14 +109,13 @@ namespace DataCheck.system
 		{
 			DataTable dt=(DataTable)Session["Query_dt_query_Term"];
 			
-			dt.Rows.RemoveAt(e.Item.ItemIndex);
-			
 			if( ! (  myCommdb.del_TermID( e.Item.Cells[0].Text) ) )
 			{ 
 				this.Page.RegisterStartupScript("err", "<script>alert('未能删除！请联系管理员！')</script>");
 			}
 			else
 			{
+				dt.Rows.RemoveAt(e.Item.ItemIndex);
 				Session["Query_dt_query_Term"]=dt;
 				this.dgTerm.DataSource=dt;
 				this.dgTerm.DataBind();
