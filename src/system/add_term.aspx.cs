@@ -285,15 +285,13 @@ namespace DataCheck.system
 				dgTerm.DataSource = dtTerm;
 				dgTerm.DataBind();
 				dgBinder();
-				// The boxes are set read-only, but the redirect below ends the response, so this
-				// state and the alert are not shown.
+				// The boxes are set read-only and the alert is shown; after it the host's terminal
+				// list opens.
 				for(int q=0; q<dgTerm.Items.Count; q++)
 				{	for(int k=2; k<=4; k++)
 					((TextBox)((TableRow)dgTerm.Items[q]).Cells[k].Controls[1]).ReadOnly = true;
 				}
-				Page.RegisterStartupScript("saved","<script>alert('已保存！')</script>");
-				// A missing CommID query value throws here at ToString.
-				Response.Redirect("query_term.aspx?CommID="+Request.QueryString["CommID"].ToString());
+				Page.RegisterStartupScript("saved","<script>alert('已保存！');location.href='query_term.aspx?CommID="+Server.UrlEncode(Request.QueryString["CommID"])+"'</script>");
 			}
 			else
 				Page.RegisterStartupScript("errer",
