@@ -47,7 +47,7 @@ namespace DataCheck.operdb
             String strCon = ConfigurationSettings.AppSettings["DBConn"];
             SqlConnection myConn = new SqlConnection( strCon );
 
-            // Returns false only when the procedure sets @Err to a nonzero value.
+            // Returns false when the procedure sets @Err to a nonzero value or raises an error.
             SqlCommand myCommand  = myConn.CreateCommand();
             myCommand.CommandType = System.Data.CommandType.StoredProcedure;
             myCommand.CommandText ="sp_Del_CommID_at_Adding";
@@ -72,6 +72,7 @@ namespace DataCheck.operdb
             }
             catch (SqlException)
             {
+                return false;
             }
             finally
             {
@@ -222,7 +223,7 @@ namespace DataCheck.operdb
             String strCon = ConfigurationSettings.AppSettings["DBConn"];
             SqlConnection myConn = new SqlConnection( strCon );
 
-            // Same pattern as delCommID, applied to a terminal ID: a nonzero @Err gives false.
+            // Same pattern as delCommID, applied to a terminal ID: a nonzero @Err or an error gives false.
             SqlCommand myCommand  = myConn.CreateCommand();
             myCommand.CommandType = System.Data.CommandType.StoredProcedure;
             myCommand.CommandText ="sp_Del_TermID_at_Adding";
@@ -247,6 +248,7 @@ namespace DataCheck.operdb
             }
             catch (SqlException)
             {
+                return false;
             }
             finally
             {
@@ -286,8 +288,8 @@ namespace DataCheck.operdb
         /// <returns> structTerm</returns>
         public structTerm get_Term_Detail(string strTermID)
         {
-            // The struct starts at default values. Any exception in the try leaves the fields
-            // assigned before the failure in place and returns the rest at their defaults.
+            // The struct starts at default values. An error message from the procedure or any
+            // exception in the try is thrown to the caller, so no partly filled struct is returned.
             structTerm qTerm = new structTerm();
             
             String strCon = ConfigurationSettings.AppSettings["DBConn"];
@@ -419,8 +421,8 @@ namespace DataCheck.operdb
             
             
      
-            // Only the connection is released in finally. Any exception is swallowed and the
-            // caller still gets a struct back.
+            // Only the connection is released in finally. Any exception is passed on to the
+            // caller.
             try
             {
                 myConn.Open();
@@ -430,6 +432,7 @@ namespace DataCheck.operdb
                 if (strErrMessage.Length !=0)
                 {
                     string strErr = "»ñÈ¡ÖÕ¶Ë²»³É¹Š£¡"+strErrMessage.ToString();
+                    throw new Exception(strErr);
                 }
                 qTerm.TermID = strTermID;
                 qTerm.TermName = paraTermName.Value.ToString();
@@ -439,7 +442,7 @@ namespace DataCheck.operdb
                 qTerm.InstallLoca = paraInstallLoca.Value.ToString();
                 qTerm.InstallAddr = paraInstallAddr.Value.ToString();
                 // Anol and Digi have no empty-value guard. A null from the procedure turns into
-                // "", Convert.ToInt32 throws, and the catch returns the struct only partly filled.
+                // "", Convert.ToInt32 throws, and the catch passes the exception on.
                 qTerm.Anol = Convert.ToInt32(para_I_Anol.Value.ToString());
                 qTerm.Digi = Convert.ToInt32(para_I_Digi.Value.ToString());
                 // A null output becomes DBNull, whose ToString is "", so these five numeric fields
@@ -478,6 +481,7 @@ namespace DataCheck.operdb
             {
                 string strErr = err.Message.ToString();
                 string serr = strErr;
+                throw;
             }
             finally
             {
@@ -936,8 +940,7 @@ namespace DataCheck.operdb
                         strErrMessage= paraErrMessage.Value.ToString();
                         if(strErrMessage.Length !=0)
                         {
-
-
+                            return false;
                         }
                     }
                     catch(SqlException er)
