@@ -173,6 +173,9 @@ Public Class DB_Class
             da.Dispose()
             cmd.Dispose()
         Catch ex As Exception
+            ' A failed statement ends the pending transaction, so the next write on the
+            ' connection is not left inside it.
+            RollbackTransaction()
             Throw New Exception("ExecuteSql Error", ex)
         End Try
 
@@ -202,6 +205,9 @@ Public Class DB_Class
             da.Dispose()
             cmd.Dispose()
         Catch ex As Exception
+            ' A failed statement ends the pending transaction, so the next write on the
+            ' connection is not left inside it.
+            RollbackTransaction()
             Throw New Exception("ExecuteSql Error", ex)
         End Try
 
@@ -399,16 +405,11 @@ Public Class DB_Class
 
 
         BeginTransaction()
-        Try
-            ' As in Edit_DCheckDB, a site added in use takes the flag from all the others first.
-            If sHP_Use = 1 Then ExecuteSql("update 管理データ set 使用フラグ = 0")
-            ' The values follow the column order named in the insert.
-            ExecuteSqlParams(sqlString, sHP_Name, sHP_URL, sHP_Use, sHP_del)
-            CommitTransaction()
-        Catch ex As Exception
-            RollbackTransaction()
-            Throw
-        End Try
+        ' As in Edit_DCheckDB, a site added in use takes the flag from all the others first.
+        If sHP_Use = 1 Then ExecuteSql("update 管理データ set 使用フラグ = 0")
+        ' The values follow the column order named in the insert.
+        ExecuteSqlParams(sqlString, sHP_Name, sHP_URL, sHP_Use, sHP_del)
+        CommitTransaction()
 
 
         ReDim m_DBData.HPID(500)
@@ -501,14 +502,9 @@ Public Class DB_Class
                              & "削除フラグ = ? where ID = " & sID & ""
 
         BeginTransaction()
-        Try
-            ' The four values fill the four ? marks; ID is already part of the SQL text.
-            ExecuteSqlParams(sqlString, sHP_Name, sHP_URL, sHP_Use, sHP_del)
-            CommitTransaction()
-        Catch ex As Exception
-            RollbackTransaction()
-            Throw
-        End Try
+        ' The four values fill the four ? marks; ID is already part of the SQL text.
+        ExecuteSqlParams(sqlString, sHP_Name, sHP_URL, sHP_Use, sHP_del)
+        CommitTransaction()
 
 
         ' Clearing the flag on every other row leaves at most one site marked in use, so Use_flg
@@ -518,13 +514,8 @@ Public Class DB_Class
             sqlString = "update 管理データ set 使用フラグ = 0 where ID <> " & sID & ""
             ' This runs in its own transaction after the first commit.
             BeginTransaction()
-            Try
-                ExecuteSql(sqlString)
-                CommitTransaction()
-            Catch ex As Exception
-                RollbackTransaction()
-                Throw
-            End Try
+            ExecuteSql(sqlString)
+            CommitTransaction()
 
         End If
 
@@ -611,13 +602,8 @@ Public Class DB_Class
                              & "プリンタフォントフラグ = '" & m_DBUseData.PrinterFont_flg & "' where ID = " & m_DBUseData.ID_flg & ""
 
         BeginTransaction()
-        Try
-            ExecuteSql(sqlString)
-            CommitTransaction()
-        Catch ex As Exception
-            RollbackTransaction()
-            Throw
-        End Try
+        ExecuteSql(sqlString)
+        CommitTransaction()
 
         _class = Nothing
 
@@ -654,13 +640,8 @@ Public Class DB_Class
         sqlString = "update 管理データ set 削除フラグ = 1 where ID = " & sID & ""
 
         BeginTransaction()
-        Try
-            ExecuteSql(sqlString)
-            CommitTransaction()
-        Catch ex As Exception
-            RollbackTransaction()
-            Throw
-        End Try
+        ExecuteSql(sqlString)
+        CommitTransaction()
 
 
         m_DBData.IDCount = 0
@@ -755,13 +736,8 @@ Public Class DB_Class
         sqlString = "delete from 管理データ where ID = " & sID & ""
 
         BeginTransaction()
-        Try
-            ExecuteSql(sqlString)
-            CommitTransaction()
-        Catch ex As Exception
-            RollbackTransaction()
-            Throw
-        End Try
+        ExecuteSql(sqlString)
+        CommitTransaction()
 
 
         m_DBData.IDCount = 0
