@@ -6,7 +6,7 @@ using Xunit;
 
 namespace DataCheck.Tests
 {
-	/// <summary>W18 hosts, terminals and meters (config_system frames), W19 the older pages (system/).</summary>
+	/// <summary>Hosts, terminals and meters (config_system frames) and the older pages (system/).</summary>
 	public class ConfigTests
 	{
 		const string L = "config_system/left_frame_comm.aspx", D = "config_system/left_frame_comm_details.aspx",
@@ -37,7 +37,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W18_HostTerminalAndMeterAddedThroughTheFrames()
+		public void HostTerminalAndMeterAddedThroughTheFrames()
 		{
 			Clean();
 			Site.Sql("insert into meterinfo values('cf_p','压力计','PT','','4-20mA','01','MPa',1.6,1,3,1,0,0.6,0.1,0.05)");
@@ -84,7 +84,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W18_HostWithTerminalsIsKeptUntilTheyAreDeleted()
+		public void HostWithTerminalsIsKeptUntilTheyAreDeleted()
 		{
 			Rows();
 			var s = new Site();
@@ -115,7 +115,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W18_UsedMobileNumberAndRepeatedPortsAreRefused()
+		public void UsedMobileNumberAndRepeatedPortsAreRefused()
 		{
 			Rows();
 			Site.Sql("delete from region where ID=760");
@@ -155,7 +155,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W19_SettingAddsAHostWithATerminalThatTheQueryFinds()
+		public void SettingAddsAHostWithATerminalThatTheQueryFinds()
 		{
 			Clean();
 			var s = new Site();
@@ -195,7 +195,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W19_QueryPagesKeepHostsWithTerminalsAndRefuseARepeatedDataType()
+		public void QueryPagesKeepHostsWithTerminalsAndRefuseARepeatedDataType()
 		{
 			Rows();
 			Site.Sql("insert into meterinfo values('cf_p','压力计','PT','','4-20mA','01','MPa',1.6,1,3,1,0,0.6,0.1,0.05)");
@@ -226,7 +226,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W19_ConfigPortSavesAPortAndGoesBackToTheTerminals()
+		public void ConfigPortSavesAPortAndGoesBackToTheTerminals()
 		{
 			Rows();
 			var s = new Site();

@@ -7,7 +7,7 @@ using Xunit;
 
 namespace DataCheck.Tests
 {
-	/// <summary>W6 pressure curves, W7 threshold search, W8 related points.</summary>
+	/// <summary>Pressure curves, threshold search, related points.</summary>
 	public class CurvesTests
 	{
 		const string DA = "left/left_DA.aspx", DA2 = "left/left_DA2.aspx", RM = "left/LeftMeasure.aspx";
@@ -46,7 +46,7 @@ namespace DataCheck.Tests
 		static string Series(int n, params string[] v) => string.Join(",", v.Concat(Enumerable.Repeat("", n - v.Length)));
 
 		[Fact]
-		public void W6_HourCurveOfOnePoint()
+		public void HourCurveOfOnePoint()
 		{
 			Points();
 			var s = new Site().LogIn();
@@ -60,7 +60,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W6_CompareModesTakeTheGroupOnceAndMarkMissingValues()
+		public void CompareModesTakeTheGroupOnceAndMarkMissingValues()
 		{
 			Points();
 			var s = new Site().LogIn();
@@ -79,7 +79,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W7_DaysBelowAThreshold()
+		public void DaysBelowAThreshold()
 		{
 			Points();
 			var s = new Site().LogIn();
@@ -103,7 +103,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W8_RelatedPointsAverageAndCurves()
+		public void RelatedPointsAverageAndCurves()
 		{
 			Points();
 			var s = new Site().LogIn();
@@ -119,7 +119,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W8_PartOfADayAveragesHourRowsAndTooManySlotsAreRefused()
+		public void PartOfADayAveragesHourRowsAndTooManySlotsAreRefused()
 		{
 			Points();
 			var s = new Site().LogIn();

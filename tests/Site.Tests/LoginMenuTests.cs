@@ -5,7 +5,7 @@ namespace DataCheck.Tests
 	public class LoginMenuTests
 	{
 		[Fact]
-		public void W1_RightPasswordReachesTheFramesWrongOneStaysOnLogin()
+		public void RightPasswordReachesTheFramesWrongOneStaysOnLogin()
 		{
 			var s = new Site();
 			s.Get("default.aspx");
@@ -25,7 +25,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W1_LogInFromTheAddress()
+		public void LogInFromTheAddress()
 		{
 			var s = new Site();
 			s.Get("login.aspx?account=admin&pwd=admin&type=2");
@@ -35,7 +35,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W2_MenuShowsOnlyTheAccountsModules()
+		public void MenuShowsOnlyTheAccountsModules()
 		{
 			Site.Sql("delete from dc_mapping where account='w2'");
 			Site.Sql("delete from dc_userinfo where account='w2'");
@@ -51,7 +51,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W2_TopWithoutSessionGoesToLogin()
+		public void TopWithoutSessionGoesToLogin()
 		{
 			var s = new Site();
 			s.Get("top.aspx");

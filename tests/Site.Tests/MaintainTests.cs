@@ -6,7 +6,7 @@ using Xunit;
 
 namespace DataCheck.Tests
 {
-	/// <summary>W16 measuring-point master data, W17 users and rights.</summary>
+	/// <summary>Measuring-point master data, users and rights.</summary>
 	public class MaintainTests
 	{
 		const string MS = "maintain/MeasureSetting.aspx", NM = "maintain/newMeasureSetting.aspx", SM = "maintain/sysmaintain.aspx";
@@ -43,7 +43,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W16_AddEditAndDeleteAMeasuringPoint()
+		public void AddEditAndDeleteAMeasuringPoint()
 		{
 			Points();
 			var s = new Site().LogIn();
@@ -63,7 +63,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W16_RefusesDuplicateIdBadQueryAndBadCoordinates()
+		public void RefusesDuplicateIdBadQueryAndBadCoordinates()
 		{
 			Points();
 			Site.Sql("insert into measuresetting(MeasureID,MeasureName,GroupID) values('750001','mt一','1')");
@@ -89,7 +89,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W16_DeleteTakesTheClickedRowOnlyWhenConfirmedAndNotWhileEditing()
+		public void DeleteTakesTheClickedRowOnlyWhenConfirmedAndNotWhileEditing()
 		{
 			Points();
 			Site.Sql("insert into measuresetting(MeasureID,MeasureName,GroupID) values('750001','mt点','1'),('750002','mt点','1')");
@@ -124,7 +124,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W17_NewAccountWithARightSeesThatModuleOnly()
+		public void NewAccountWithARightSeesThatModuleOnly()
 		{
 			Users();
 			NewUser(new Site().LogIn(), "mt_user", "mtpw");
@@ -135,7 +135,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W17_RefusesTakenAccountAndLongPassword()
+		public void RefusesTakenAccountAndLongPassword()
 		{
 			Users();
 			var s = new Site().LogIn();
@@ -151,7 +151,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W17_EditRenamesTheAccountWithItsRightsAndDeleteRemovesIt()
+		public void EditRenamesTheAccountWithItsRightsAndDeleteRemovesIt()
 		{
 			Users();
 			var o = new Site().LogIn(); // a second administrator, whose page was opened before mt_a came

@@ -4,7 +4,7 @@ using Xunit;
 
 namespace DataCheck.Tests
 {
-	/// <summary>W13 live map and alert confirmation, W14 point map layout, W15 point groups.</summary>
+	/// <summary>Live map and alert confirmation, point map layout, point groups.</summary>
 	public class MapsTests
 	{
 		const string Group = "analyseset/groupset.aspx";
@@ -35,7 +35,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W13_LiveMapShowsThePointsAndTheAlertIsConfirmed()
+		public void LiveMapShowsThePointsAndTheAlertIsConfirmed()
 		{
 			Rows();
 			var s = new Site().LogIn();
@@ -58,7 +58,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W14_PointsDraggedOnTheMapAreSaved()
+		public void PointsDraggedOnTheMapAreSaved()
 		{
 			Rows();
 			var s = new Site().LogIn();
@@ -77,7 +77,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W15_GroupIsMadeFilledInOrderAndDeleted()
+		public void GroupIsMadeFilledInOrderAndDeleted()
 		{
 			Rows();
 			var s = new Site().LogIn();

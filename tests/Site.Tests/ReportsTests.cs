@@ -3,7 +3,7 @@ using Xunit;
 
 namespace DataCheck.Tests
 {
-	/// <summary>W3 readings table, W4 operation report, W5 one point's day (terminals 7100/7101, points 710001/710101).</summary>
+	/// <summary>Readings table, operation report, one point's day (terminals 7100/7101, points 710001/710101).</summary>
 	public class ReportsTests
 	{
 		const string Day = "2024-03-05";
@@ -25,7 +25,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W3_StationHoursShowTheirReadings()
+		public void StationHoursShowTheirReadings()
 		{
 			Seed();
 			var s = new Site().LogIn();
@@ -46,7 +46,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W4_PanelsOpenTheReportChartAndItsTable()
+		public void PanelsOpenTheReportChartAndItsTable()
 		{
 			Seed();
 			var s = new Site().LogIn();
@@ -75,7 +75,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W5_PointsDayWithItsAlerts()
+		public void PointsDayWithItsAlerts()
 		{
 			Seed();
 			var s = new Site().LogIn();
@@ -87,7 +87,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W3_NoStationOrTooMuchDataIsRefused()
+		public void NoStationOrTooMuchDataIsRefused()
 		{
 			Seed();
 			var s = new Site().LogIn();
@@ -102,7 +102,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W4_OnlyASinglePointReportDrawsLimitsAndAlerts()
+		public void OnlyASinglePointReportDrawsLimitsAndAlerts()
 		{
 			Seed();
 			var s = new Site().LogIn();
@@ -123,7 +123,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W5_EmptyDayPointWithoutRangeOrNoPoint()
+		public void EmptyDayPointWithoutRangeOrNoPoint()
 		{
 			Seed(range: 0);
 			Site.Sql("insert into measuredata(MeasureID,I_DataType,CollDateTime,N_Num,I_Tag) values('710001','01',@p0,2.4,0)", Day + " 06:00:00");

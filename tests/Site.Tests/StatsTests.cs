@@ -3,7 +3,7 @@ using Xunit;
 
 namespace DataCheck.Tests
 {
-	/// <summary>W9 abnormal data, W10 manual day data and average pressure, W11 pass-rate statistics, W12 flow report.</summary>
+	/// <summary>Abnormal data, manual day data and average pressure, pass-rate statistics, flow report.</summary>
 	public class StatsTests
 	{
 		/// <summary>Terminal 7300 with pressure point 730001, flow points 730002 (instant) and 730006 (cumulative); 730101 another pressure point.</summary>
@@ -35,7 +35,7 @@ namespace DataCheck.Tests
 			Open(s, "left_AB.aspx", "DropDownList3", measureid, "Webcalendar1", from, "Webcalendar2", to, "RadioButtonList1", type, "Button1", "查询");
 
 		[Fact]
-		public void W9_OutOfRangeReadingsOfOnePoint()
+		public void OutOfRangeReadingsOfOnePoint()
 		{
 			Station();
 			Site.Sql("insert into measureoutalert(measureid,measurename,colldatetime,n_num,i_tag) values"
@@ -49,7 +49,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W9_BreaksByEndTimeVoltageByStationAllPointsAndBadRange()
+		public void BreaksByEndTimeVoltageByStationAllPointsAndBadRange()
 		{
 			Station();
 			Site.Sql("insert into measurebreakalert(measureid,measurename,collstarttime,n_startnum,collendtime,n_endnum,n_ratio) values"
@@ -75,7 +75,7 @@ namespace DataCheck.Tests
 			new[] { "Button1", "统计", "txt_num_1", n1, "txt_tag_1", t1, "txt_num_2", n2, "txt_tag_2", t2, "txt_num_3", n3, "txt_tag_3", t3 };
 
 		[Fact]
-		public void W10_EditedReadingIsSavedAndAveraged()
+		public void EditedReadingIsSavedAndAveraged()
 		{
 			Station();
 			Readings("730001", "2020-11-03 08:00", 0.3, "2020-11-03 12:00", 0.25, "2020-11-03 16:00", 0.35);
@@ -94,7 +94,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W10_AddDeleteAndFlagManualReadings()
+		public void AddDeleteAndFlagManualReadings()
 		{
 			Station();
 			Readings("730001", "2020-11-03 08:00", 0.3, "2020-11-03 12:00", 0.25);
@@ -118,7 +118,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W11_DayAndMonthPassRates()
+		public void DayAndMonthPassRates()
 		{
 			Station();
 			Site.Sql("insert into avgpressure_stat(measureid,colldate,n_count,n_hg,n_hgl,n_ap,n_max,n_min,i_tag) values"
@@ -145,7 +145,7 @@ namespace DataCheck.Tests
 				"Webcalendar1", from, "Webcalendar2", to, "DropDownList1", h1, "DropDownList2", h2, "Button1", "查询");
 
 		[Fact]
-		public void W12_DailyFlowTotals()
+		public void DailyFlowTotals()
 		{
 			Station();
 			Readings("730006", "2020-11-03 08:00", 10, "2020-11-03 09:00", 15, "2020-11-04 08:00", 20, "2020-11-05 00:00", 99);
@@ -157,7 +157,7 @@ namespace DataCheck.Tests
 		}
 
 		[Fact]
-		public void W12_HourlyTotalsPagingAndFlowBreaks()
+		public void HourlyTotalsPagingAndFlowBreaks()
 		{
 			Station();
 			Readings("730006", "2020-11-03 07:59", 1, "2020-11-03 08:00", 10, "2020-11-03 08:50", 2.5, "2020-11-03 09:00", 7);
