@@ -2,7 +2,7 @@ Imports System.Collections.Generic
 Imports Microsoft.Win32
 
 ''' <summary>
-''' The inventory program's jobs (V1..V6), through its own forms and classes. The program's
+''' The inventory program's jobs, through its own forms and classes. The program's
 ''' database is data/dcheck.mdb beside the test assembly; the registry is Mono's store
 ''' (scripts/test-inventory points MONO_REGISTRY_PATH at a temporary folder).
 ''' </summary>
@@ -15,7 +15,7 @@ Public Class InventoryTests
         Return f
     End Function
 
-    ' V1: Loading runs the 19 checks at start and the tabs show them; the categories are on.
+    ' Loading runs the 19 checks at start and the tabs show them; the categories are on.
     <Fact>
     Public Sub InventoryAtStart()
         Using key As RegistryKey = Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall")
@@ -41,7 +41,7 @@ Public Class InventoryTests
         End Try
     End Sub
 
-    ' V2: the results are written to the text file chosen in the save dialog; cancelled, the
+    ' The results are written to the text file chosen in the save dialog; cancelled, the
     ' dialog is all that shows (no 出力完了).
     <Fact>
     Public Sub SaveResultsAsText()
@@ -66,7 +66,7 @@ Public Class InventoryTests
         End Try
     End Sub
 
-    ' V3: LinkSet adds, edits and deletes sites; an empty name is refused; the site in use gives
+    ' LinkSet adds, edits and deletes sites; an empty name is refused; the site in use gives
     ' the global IP, and adding or editing a site as "in use" takes the flag from the others.
     <Fact>
     Public Sub LookupSites()
@@ -145,7 +145,7 @@ Public Class InventoryTests
         End Using
     End Sub
 
-    ' V4: a category switched off is saved in 設定データ and read at the next start.
+    ' A category switched off is saved in 設定データ and read at the next start.
     <Fact>
     Public Sub CategoryMenusAreSavedForNextStart()
         Dim f As Main = Start()
@@ -163,7 +163,7 @@ Public Class InventoryTests
         End Try
     End Sub
 
-    ' V5: help shows the menus' help and closes; disposing it ends (no recursion).
+    ' Help shows the menus' help and closes; disposing it ends (no recursion).
     <Fact>
     Public Sub HelpOpensAndCloses()
         Dim h As New DataCheck.Help
@@ -173,7 +173,7 @@ Public Class InventoryTests
         Assert.True(h.IsDisposed)
     End Sub
 
-    ' V6: the version menu shows the program's name and version, and closes.
+    ' The version menu shows the program's name and version, and closes.
     <Fact>
     Public Sub VersionShowsNameAndVersion()
         Dim p As New Production
