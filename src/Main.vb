@@ -6,12 +6,12 @@ Public Class Main
     ''' </summary>
     Private Sub Main_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim DBClass As New DB_Class
-        Dim FileClass As New DataCheckClass
+        Dim DCheck As New DataCheckClass
 
         TabControl.Visible = False
 
         'アプリケーションパスの設定
-        m_DBData.DB_Path = FileClass.GetAppPath()
+        m_DBData.DB_Path = DCheck.GetAppPath()
 
         'アーレーオブジェクトの設定
         ReDim m_DCheckData.HDDList(500)
