@@ -75,7 +75,7 @@ Public Class DataCheckClass
         Dim registry = ""
         Dim wc As WebClient = New WebClient()
 
-        Dim WMItest As Object
+        Dim WMILocator As Object
         Dim ManagementObject As Object
         Dim DirectX As Object
         Dim DirectXWork As Object
@@ -83,8 +83,8 @@ Public Class DataCheckClass
 
         ' The WMI connection is made on every call, including cases that never use it.
         ' ConnectServer with no arguments connects to the local machine's default namespace.
-        WMItest = CreateObject("WbemScripting.SWbemLocator")
-        ObjWMIService = WMItest.ConnectServer
+        WMILocator = CreateObject("WbemScripting.SWbemLocator")
+        ObjWMIService = WMILocator.ConnectServer
 
         Select Case loop_count
             Case 1
@@ -539,7 +539,7 @@ Public Class DataCheckClass
         colItems = Nothing
         objItem = Nothing
         ObjWMIService = Nothing
-        WMItest = Nothing
+        WMILocator = Nothing
         DirectXVersion = Nothing
         DirectXWork = Nothing
         ManagementObject = Nothing
