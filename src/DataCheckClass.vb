@@ -104,8 +104,7 @@ Public Class DataCheckClass
                         ' Only the first IPv4 address in the host entry is stored. If there is
                         ' none, IPAdressText is left unchanged.
                         If ipAddress.AddressFamily = System.Net.Sockets.AddressFamily.InterNetwork Then
-                            Dim ipAddress_View As System.Net.IPAddress = ipAddress
-                            m_DCheckData.IPAdressText = ipAddress_View.ToString()
+                            m_DCheckData.IPAdressText = ipAddress.ToString()
                             Exit For
                         End If
                     Next
@@ -552,13 +551,9 @@ Public Class DataCheckClass
     '実行ファイルのあるフォルダのパスを取得する
     '----------------------------------------------------------------------------
     Public Function GetAppPath() As String
-        Dim myPath As String
-
         ' This returns the folder of the running assembly's file, not the current working
         ' directory.
-        myPath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
-
-        Return myPath
+        Return Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
     End Function
 
 End Class
