@@ -39,8 +39,8 @@ Public Class DB_Class
         Try
 
             '新規にデータベースの作成
-            Dim clsid1 As New Guid("00000602-0000-0010-8000-00AA006D2EA4")
-            d_catParent = System.Activator.CreateInstance(System.Type.GetTypeFromCLSID(clsid1))
+            Dim catalogClsid As New Guid("00000602-0000-0010-8000-00AA006D2EA4")
+            d_catParent = System.Activator.CreateInstance(System.Type.GetTypeFromCLSID(catalogClsid))
 
             'CatalogオブジェクトのCreateメソッドを実行
             d_catParent.Create(strDBFile)
@@ -52,8 +52,8 @@ Public Class DB_Class
             strTableName = "管理データ"
 
             ' テーブルのインスタンス作成
-            Dim clsid2 As New Guid("00000609-0000-0010-8000-00AA006D2EA4")
-            d_tabChild = System.Activator.CreateInstance(System.Type.GetTypeFromCLSID(clsid2))
+            Dim tableClsid As New Guid("00000609-0000-0010-8000-00AA006D2EA4")
+            d_tabChild = System.Activator.CreateInstance(System.Type.GetTypeFromCLSID(tableClsid))
 
             With d_tabChild
                 .Name = strTableName
