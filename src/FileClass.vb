@@ -12,7 +12,6 @@ Public Class FileClass
 
         Dim FileText As String = ""
         Dim i As Integer
-        Dim strMessage As String
 
 
         Dim myFile As New SaveFileDialog()
@@ -136,9 +135,7 @@ Public Class FileClass
                 '書き込みに使用した Stream を閉じる
                 writeStream.Close()
 
-                strMessage = "テキストファイルへの保存が完了しました" + Chr(13) + "ご確認ください"
-
-                MessageBox.Show(strMessage, "出力完了")
+                MessageBox.Show("テキストファイルへの保存が完了しました" + Chr(13) + "ご確認ください", "出力完了")
 
             End If
 
