@@ -1,4 +1,4 @@
-<%@ Page language="c#" Codebehind="right_frame_term.cs" AutoEventWireup="false" Inherits="DataCheck.config_system.right_frame_term" %>
+<%@ Page language="c#" Codebehind="right_frame_term.aspx.cs" AutoEventWireup="false" Inherits="DataCheck.config_system.right_frame_term" %>
 <!DOCTYPE HTML PUBLIC "-//W3C//DTD HTML 4.0 Transitional//EN">
 <html>
 <head>
