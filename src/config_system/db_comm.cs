@@ -18,10 +18,9 @@ namespace DataCheck.config_system
         }
 
         /// <summary>
-        /// Despite the name this closes an open connection; on a newly built connection it does
-        /// nothing.
+        /// Closes an open connection; on a newly built connection it does nothing.
         /// </summary>
-        protected void is_open(SqlConnection cn)
+        protected void close_if_open(SqlConnection cn)
         {
             //判断连接是否关闭,如果为启用状态,则关闭连接
             if (cn.State == ConnectionState.Open)
@@ -38,7 +37,7 @@ namespace DataCheck.config_system
             string strConnection = ConfigurationSettings.AppSettings["DBConn"];
             // Each call reads DBConn and uses a new connection, so calls share no state.
             SqlConnection myConnection = new SqlConnection(strConnection);
-            is_open(myConnection);
+            close_if_open(myConnection);
 
             SqlDataAdapter da = new SqlDataAdapter(strcommand, myConnection);
 
@@ -62,7 +61,7 @@ namespace DataCheck.config_system
            //读取connectionString配置
             string strConnection = ConfigurationSettings.AppSettings["DBConn"];
             SqlConnection myConnection = new SqlConnection(strConnection);
-            is_open(myConnection);
+            close_if_open(myConnection);
 
             //创建一个连接命令对象
             SqlCommand myCommand = new SqlCommand(strcommand, myConnection);
@@ -164,7 +163,7 @@ namespace DataCheck.config_system
             outparam.Direction = ParameterDirection.Output;  //设定参数为out类型
             try
             {
-                is_open(myConnection);
+                close_if_open(myConnection);
                 myConnection.Open();
                 int retValue = cmd.ExecuteNonQuery();//执行sql并返回影响条数
                 // A null or DBNull output is read as empty and so as success.
@@ -202,7 +201,7 @@ namespace DataCheck.config_system
             string myScalar="";
 
             //创建SQL命令对象
-            is_open(myConnection);
+            close_if_open(myConnection);
             SqlCommand  myCommand = new SqlCommand(strcommand, myConnection);
             try
             {
@@ -231,7 +230,7 @@ namespace DataCheck.config_system
         {
             string strConnection = ConfigurationSettings.AppSettings["DBConn"];
             SqlConnection myConnection = new SqlConnection(strConnection);
-            is_open(myConnection);
+            close_if_open(myConnection);
             //创建SQL命令对象
 
             SqlCommand myCommand = myConnection.CreateCommand();
@@ -289,7 +288,7 @@ namespace DataCheck.config_system
             SqlConnection myConnection = new SqlConnection(strConnection);
 
             //创建SQL命令对象
-            is_open(myConnection);
+            close_if_open(myConnection);
             SqlCommand myCommand = new SqlCommand(strcommand, myConnection);
             try
             {
@@ -313,7 +312,7 @@ namespace DataCheck.config_system
             bool flag = false;
             string strConnection = ConfigurationSettings.AppSettings["DBConn"];
             SqlConnection myConnection = new SqlConnection(strConnection);
-            is_open(myConnection);
+            close_if_open(myConnection);
             // 创建SQL命令对象
             SqlCommand myCommand = myConnection.CreateCommand();
 

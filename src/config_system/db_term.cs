@@ -389,7 +389,7 @@ namespace DataCheck.config_system
             string Conn = ConfigurationSettings.AppSettings["DBConn"];
             SqlConnection myConnection = new SqlConnection(Conn);
 
-            is_open(myConnection);
+            close_if_open(myConnection);
 
             // The adapter sends this name as command text without setting the command type to
             // StoredProcedure.
@@ -452,7 +452,7 @@ namespace DataCheck.config_system
             string Conn = ConfigurationSettings.AppSettings["DBConn"];
             SqlConnection myConnection = new SqlConnection(Conn);
 
-            is_open(myConnection);
+            close_if_open(myConnection);
 
             SqlCommand myCommand = new SqlCommand(strcommand, myConnection);
             string str_des = "";
