@@ -69,8 +69,7 @@ namespace DataCheck.config_system
             try
             {
                 myConnection.Open();
-                int result = myCommand.ExecuteNonQuery();
-                return result;
+                return myCommand.ExecuteNonQuery();
             }
             finally
             {
@@ -165,7 +164,7 @@ namespace DataCheck.config_system
             {
                 close_if_open(myConnection);
                 myConnection.Open();
-                int retValue = cmd.ExecuteNonQuery();//执行sql并返回影响条数
+                cmd.ExecuteNonQuery();//执行sql并返回影响条数
                 // A null or DBNull output is read as empty and so as success.
                 if (outparam.Value.ToString().Length == 0)
                 {
@@ -294,8 +293,7 @@ namespace DataCheck.config_system
             {
                 myConnection.Open();
                 // Throws if the query returns null or a non-int value; the finally still closes.
-                int num = (int)myCommand.ExecuteScalar();
-                return num;
+                return (int)myCommand.ExecuteScalar();
             }
             finally
             {

@@ -199,8 +199,6 @@ namespace DataCheck.config_system
         }
         public DataTable query_meterinfo(string meterid)
         {
-            string strConnection = ConfigurationSettings.AppSettings["DBConn"];
-            SqlConnection myConnection = new SqlConnection(strConnection);
             // The quote in meterid is doubled so the id stays one string literal.
             string strcommand = "select * from meterinfo where meterid='" + meterid.Replace("'", "''") + "'";
             return return_datatable(strcommand);
@@ -208,8 +206,6 @@ namespace DataCheck.config_system
         //返回确定终端的信息
         public DataTable query_now_terminfor(string termid)
         {
-            string strConnection = ConfigurationSettings.AppSettings["DBConn"];
-            SqlConnection myConnection = new SqlConnection(strConnection);
             string strcommand = "select termid, installaddr, installloca from terminalsetting where termid='"
                 + termid.Replace("'", "''") + "'";
             return return_datatable(strcommand);

@@ -167,7 +167,6 @@ namespace DataCheck.config_system
                 string errMessage = myParameter.Value.ToString();
                 if (errMessage.Length > 0)
                 {
-                    string errStr = errMessage.ToString();
                     return false;
                 }
             }
@@ -317,7 +316,6 @@ namespace DataCheck.config_system
                 string errMessage = myParameter.Value.ToString();
                 if (errMessage.Length > 0)
                 {
-                    string errStr = errMessage.ToString();
                     return false;
                 }
             }
