@@ -357,11 +357,11 @@ namespace DataCheck.config_system
 
                 myCommand.ExecuteNonQuery();
 
-                int errMessage;
+                int errcode;
                 // An @Err left as DBNull becomes an empty string, and Convert.ToInt32 then throws
                 // a FormatException that is not caught here.
-                errMessage = Convert.ToInt32(myParameter.Value.ToString());
-                if (errMessage != 0)
+                errcode = Convert.ToInt32(myParameter.Value.ToString());
+                if (errcode != 0)
                 {
                     return false;
                 }
@@ -391,10 +391,10 @@ namespace DataCheck.config_system
 
             // The adapter sends this name as command text without setting the command type to
             // StoredProcedure.
-            SqlDataAdapter myCommand = new SqlDataAdapter("sp_Query_DataLog_Type", myConnection);
+            SqlDataAdapter myAdapter = new SqlDataAdapter("sp_Query_DataLog_Type", myConnection);
 
             DataTable dt = new DataTable();
-            myCommand.Fill(dt);
+            myAdapter.Fill(dt);
             myConnection.Close();
 
             return dt;
