@@ -58,7 +58,7 @@ namespace DataCheck.config_system
         public struct_Comm Add()
         {
             string strCommID;
-            strCommID = get_new_termid();
+            strCommID = get_new_commid();
 
             struct_Comm structcomm = new struct_Comm();
             structcomm.CommID = strCommID;
@@ -99,35 +99,35 @@ namespace DataCheck.config_system
             create_dbcomm();
 
             string strCmd = "select * from commsetting where commid = '" + sql_text(strcommid) + "'";
-            DataTable dtoneterm = mydbcomm.get_details(strCmd);
+            DataTable dtonecomm = mydbcomm.get_details(strCmd);
 
             struct_Comm structcomm = new struct_Comm();
             // Returns an empty struct_Comm when the ID has no row or the row carries a marker
             // mobile number, so callers need to check CommID.
-            if ((dtoneterm.Rows.Count == 1) && (dtoneterm.Rows[0]["mobileno"].ToString() != "10000000000") && (dtoneterm.Rows[0]["mobileno"].ToString() != "20000000000"))
+            if ((dtonecomm.Rows.Count == 1) && (dtonecomm.Rows[0]["mobileno"].ToString() != "10000000000") && (dtonecomm.Rows[0]["mobileno"].ToString() != "20000000000"))
             {
-                structcomm.CommID = dtoneterm.Rows[0]["commid"].ToString();
-                structcomm.CommName = dtoneterm.Rows[0]["commname"].ToString();
+                structcomm.CommID = dtonecomm.Rows[0]["commid"].ToString();
+                structcomm.CommName = dtonecomm.Rows[0]["commname"].ToString();
 
                 // Converting to int first drops any fraction, e.g. a stored 9600.5 becomes 9600.
-                structcomm.CommSpeed = Convert.ToDecimal(Convert.ToInt32(dtoneterm.Rows[0]["commspeed"]));
-                structcomm.ComPortID = dtoneterm.Rows[0]["comportid"].ToString();
-                structcomm.MobileNo = dtoneterm.Rows[0]["mobileno"].ToString();
-                structcomm.ReceiveCycle = Convert.ToDecimal(Convert.ToInt32(dtoneterm.Rows[0]["receivecycle"]));
-                structcomm.Note = dtoneterm.Rows[0]["note"].ToString();
+                structcomm.CommSpeed = Convert.ToDecimal(Convert.ToInt32(dtonecomm.Rows[0]["commspeed"]));
+                structcomm.ComPortID = dtonecomm.Rows[0]["comportid"].ToString();
+                structcomm.MobileNo = dtonecomm.Rows[0]["mobileno"].ToString();
+                structcomm.ReceiveCycle = Convert.ToDecimal(Convert.ToInt32(dtonecomm.Rows[0]["receivecycle"]));
+                structcomm.Note = dtonecomm.Rows[0]["note"].ToString();
 
                 // An empty or NULL TransType is read as 0.
-                structcomm.TransType = (dtoneterm.Rows[0]["TransType"].ToString() == "" ? 0 : Convert.ToInt32(dtoneterm.Rows[0]["TransType"]));
+                structcomm.TransType = (dtonecomm.Rows[0]["TransType"].ToString() == "" ? 0 : Convert.ToInt32(dtonecomm.Rows[0]["TransType"]));
 
-                structcomm.APN = dtoneterm.Rows[0]["APN"].ToString();
-                structcomm.Dns1 = dtoneterm.Rows[0]["Dns1"].ToString();
-                structcomm.Dns2 = dtoneterm.Rows[0]["Dns2"].ToString();
-                structcomm.IP = dtoneterm.Rows[0]["IP"].ToString();
+                structcomm.APN = dtonecomm.Rows[0]["APN"].ToString();
+                structcomm.Dns1 = dtonecomm.Rows[0]["Dns1"].ToString();
+                structcomm.Dns2 = dtonecomm.Rows[0]["Dns2"].ToString();
+                structcomm.IP = dtonecomm.Rows[0]["IP"].ToString();
             }
             return structcomm;
         }
 
-        string get_new_termid()
+        string get_new_commid()
         {
             string strCommID;
             char[] charsTrim={','}; 
