@@ -44,12 +44,9 @@ namespace DataCheck.config_system
         {
             create_dbcomm();
 
-            string strCommID;
             string strCmd = "select min(commid) from commsetting where mobileno <> '10000000000' and mobileno <> '20000000000'";
 
-            strCommID = mydbcomm.get_string(strCmd);
-
-            return strCommID;
+            return mydbcomm.get_string(strCmd);
         }
 
         /// <summary>

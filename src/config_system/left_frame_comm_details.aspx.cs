@@ -64,7 +64,7 @@ namespace DataCheck.config_system
 			{
 				init();
 				//获得选择前的通讯方式
-				Session["LocalTransType"]=this.ddltranstype.SelectedItem.Text.ToString().Trim();
+				Session["LocalTransType"]=this.ddltranstype.SelectedItem.Text.Trim();
 
 				//初始操作是，为防止进入数据库里默认值为诺特网的，给界面显示判断造成影响
 				this.ddltranstype.SelectedIndex=-1;

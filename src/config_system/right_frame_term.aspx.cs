@@ -425,8 +425,7 @@ namespace DataCheck.config_system
 				mystructterm.InstallAddr=tbaddr.Text.Trim();
 				mystructterm.Anol=(tbanol.Text.Trim()=="")?0:int.Parse(tbanol.Text.Trim());
 				mystructterm.Digi=(tbdigi.Text.Trim()=="")?0:int.Parse(tbdigi.Text.Trim());
-				int istrue=(ddlopen.SelectedItem.Value=="0")?0:1;
-				mystructterm.IsOpen=(istrue==0)?false:true;
+				mystructterm.IsOpen=(ddlopen.SelectedItem.Value=="0")?false:true;
 				mystructterm.CollCycle=int.Parse(tbcoll.Text.Trim());
 				mystructterm.SaveCycle=int.Parse(tbsave.Text.Trim());
 				mystructterm.SendCycle=(tbsend.Text.Trim()=="")?0:int.Parse(tbsend.Text.Trim());
