@@ -402,10 +402,10 @@ namespace DataCheck.config_system
             create_dbmeter();
 
             //取得监测点的属性默认值
-            DataTable mydt1 = get_new_meterinfo(meterid);
+            DataTable dtMeterInfo = get_new_meterinfo(meterid);
 
             //取得当前的终端主机信息
-            DataTable mydt2 = get_now_terminfo(termid);
+            DataTable dtTermInfo = get_now_terminfo(termid);
 
             //存储修改的字符串
             string strsql;
@@ -414,16 +414,16 @@ namespace DataCheck.config_system
             strsql = "insert into metersetting (" +
                 "meterid,metername,metertype,manu,installDate,installLoca,installAddr,signaltype,termid,measureid,measurename" +
                 ",datatype,c_unit,n_range,n_elevation,n_precision,n_decimal,n_scale,n_offset,n_max,n_min,n_ratio,note,i_type,i_open,portid) values (" +
-                "'" + sql_str(meterid) + "','" + sql_str(mydt1.Rows[0]["MeterName"].ToString()) + "','" + sql_str(mydt1.Rows[0]["MeterType"].ToString()) + "','" + sql_str(mydt1.Rows[0]["Manu"].ToString()) +
-                "','" + System.DateTime.Now.ToString() + "','" + sql_str(mydt2.Rows[0]["InstallLoca"].ToString()) +
-                "','" + sql_str(mydt2.Rows[0]["InstallAddr"].ToString()) + "','" + sql_str(mydt1.Rows[0]["SignalType"].ToString()) +
-                "','" + sql_str(termid) + "','" + sql_str(measureid) + "','" + sql_str(mydt1.Rows[0]["MeterName"].ToString()) +
-                "','" + sql_str(mydt1.Rows[0]["DataType"].ToString()) + "','" + sql_str(mydt1.Rows[0]["C_Unit"].ToString()) +
-                "','" + sql_str(mydt1.Rows[0]["N_Range"].ToString()) + "','" + 0 +
-                "','" + sql_str(mydt1.Rows[0]["N_Precision"].ToString()) + "','" + sql_str(mydt1.Rows[0]["N_Decimal"].ToString()) +
-                "','" + sql_str(mydt1.Rows[0]["N_Scale"].ToString()) + "','" + sql_str(mydt1.Rows[0]["N_Offset"].ToString()) +
-                "','" + sql_str(mydt1.Rows[0]["N_Max"].ToString()) + "','" + sql_str(mydt1.Rows[0]["N_Min"].ToString()) +
-                "','" + sql_str(mydt1.Rows[0]["N_Ratio"].ToString()) + "','','" + 0 + "','0','" + sql_str(newportid) + "')";
+                "'" + sql_str(meterid) + "','" + sql_str(dtMeterInfo.Rows[0]["MeterName"].ToString()) + "','" + sql_str(dtMeterInfo.Rows[0]["MeterType"].ToString()) + "','" + sql_str(dtMeterInfo.Rows[0]["Manu"].ToString()) +
+                "','" + System.DateTime.Now.ToString() + "','" + sql_str(dtTermInfo.Rows[0]["InstallLoca"].ToString()) +
+                "','" + sql_str(dtTermInfo.Rows[0]["InstallAddr"].ToString()) + "','" + sql_str(dtMeterInfo.Rows[0]["SignalType"].ToString()) +
+                "','" + sql_str(termid) + "','" + sql_str(measureid) + "','" + sql_str(dtMeterInfo.Rows[0]["MeterName"].ToString()) +
+                "','" + sql_str(dtMeterInfo.Rows[0]["DataType"].ToString()) + "','" + sql_str(dtMeterInfo.Rows[0]["C_Unit"].ToString()) +
+                "','" + sql_str(dtMeterInfo.Rows[0]["N_Range"].ToString()) + "','" + 0 +
+                "','" + sql_str(dtMeterInfo.Rows[0]["N_Precision"].ToString()) + "','" + sql_str(dtMeterInfo.Rows[0]["N_Decimal"].ToString()) +
+                "','" + sql_str(dtMeterInfo.Rows[0]["N_Scale"].ToString()) + "','" + sql_str(dtMeterInfo.Rows[0]["N_Offset"].ToString()) +
+                "','" + sql_str(dtMeterInfo.Rows[0]["N_Max"].ToString()) + "','" + sql_str(dtMeterInfo.Rows[0]["N_Min"].ToString()) +
+                "','" + sql_str(dtMeterInfo.Rows[0]["N_Ratio"].ToString()) + "','','" + 0 + "','0','" + sql_str(newportid) + "')";
             if (!mydbmeter.execute(strsql))
                 return false;
             else
