@@ -691,10 +691,10 @@ namespace DataCheck.config_system{
 							
 						// 存储新添加的检测量编号
 						hidden_meter.Value = new_meter;
-						struct_Meter mine = dm.get_meter_Details(new_meter);
+						struct_Meter meter = dm.get_meter_Details(new_meter);
 						
 						// 第六步：显示新增检测量的详细信息
-						display_details(mine);
+						display_details(meter);
 						// Called directly to trigger the client edit prompt for the newly added
 						// measure.
 						btEdit_Click("btEdit",new System.EventArgs());
