@@ -69,8 +69,8 @@ namespace DataCheck.left
 				string conn=ConfigurationSettings.AppSettings["DBConn"];
 				DataBase pdb=new DataBase();
 				pdb.Create_Connection(conn);
-				string condition="select termid,termname from terminalsetting where mobileno not in ('10000000000','20000000000') order by termid";
-				DataTable tbl=pdb.Get_Data(condition);
+				string sql="select termid,termname from terminalsetting where mobileno not in ('10000000000','20000000000') order by termid";
+				DataTable tbl=pdb.Get_Data(sql);
 				// Bound to a copy taken before the blank and "all" rows are inserted, so this list
 				// shows only real stations.
 				Dropdownlist3.DataSource=tbl.Copy();
@@ -275,9 +275,9 @@ namespace DataCheck.left
 		{
 			// The start is the first second of the start hour and the end is the last second of
 			// the end hour, e.g. hours 3 and 5 give "3:00:00" to "5:59:59".
-			string condition=this.Webcalendar1.Value.ToString()+" "+this.DropDownList1.SelectedItem.Text.ToString()+":00:00";
-			string condition1=this.Webcalendar2.Value.ToString()+" "+this.DropDownList2.SelectedItem.Text.ToString()+":59:59";
-			if(!checkdatetime(condition,condition1))				
+			string starttime=this.Webcalendar1.Value.ToString()+" "+this.DropDownList1.SelectedItem.Text.ToString()+":00:00";
+			string endtime=this.Webcalendar2.Value.ToString()+" "+this.DropDownList2.SelectedItem.Text.ToString()+":59:59";
+			if(!checkdatetime(starttime,endtime))				
 				this.Page.RegisterStartupScript("err","<script language=javascript>window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">日期输入有误，请重新输入！......</span>');</script>");
 			else
 			{				
@@ -291,13 +291,13 @@ namespace DataCheck.left
 				// string.
 				Session["rd_termlisttbl"]=tbl;
 				
-				string condition2="type=0";
-				condition2=condition2+"&starttime="+condition;
-				condition2=condition2+"&endtime="+condition1;
+				string parameter="type=0";
+				parameter=parameter+"&starttime="+starttime;
+				parameter=parameter+"&endtime="+endtime;
 
 				// timeid puts the current time into the URL, so each request uses a different
 				// address.
-				this.Page.RegisterStartupScript("open","<script language=javascript>window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">正在获取数据，请稍等！......</span>');window.open('../analyse/RealData.aspx?"+condition2+"&timeid="+System.DateTime.Now.ToString()+"','main');</script>");
+				this.Page.RegisterStartupScript("open","<script language=javascript>window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">正在获取数据，请稍等！......</span>');window.open('../analyse/RealData.aspx?"+parameter+"&timeid="+System.DateTime.Now.ToString()+"','main');</script>");
 			}
 		}
 
@@ -395,7 +395,7 @@ namespace DataCheck.left
 
 		private void Button1_Click(object sender, System.EventArgs e)
 		{
-			string condition;
+			string parameter;
 			switch(this.RadioButtonList1.SelectedIndex)
 			{
 				case 0:				
@@ -403,9 +403,9 @@ namespace DataCheck.left
 					// The start and end times are built the same way as in
 					// Dropdownlist3_SelectedIndexChanged: the whole start hour and the whole end
 					// hour.
-					string condition1=this.Webcalendar1.Value.ToString()+" "+this.DropDownList1.SelectedItem.Text.ToString()+":00:00";
-					string condition2=this.Webcalendar2.Value.ToString()+" "+this.DropDownList2.SelectedItem.Text.ToString()+":59:59";
-					if(!checkdatetime(condition1,condition2))				
+					string starttime=this.Webcalendar1.Value.ToString()+" "+this.DropDownList1.SelectedItem.Text.ToString()+":00:00";
+					string endtime=this.Webcalendar2.Value.ToString()+" "+this.DropDownList2.SelectedItem.Text.ToString()+":59:59";
+					if(!checkdatetime(starttime,endtime))				
 						this.Page.RegisterStartupScript("err","<script language=javascript>window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">日期输入有误，请重新输入！......</span>');</script>");
 					else
 					{				
@@ -417,21 +417,21 @@ namespace DataCheck.left
 						tbl.Rows[0][1]=Dropdownlist3.SelectedItem.Text.ToString();
 						Session["rd_termlisttbl"]=tbl;
 				
-						condition="type=0";
-						condition=condition+"&starttime="+condition1;
-						condition=condition+"&endtime="+condition2;
+						parameter="type=0";
+						parameter=parameter+"&starttime="+starttime;
+						parameter=parameter+"&endtime="+endtime;
 						
-						this.Page.RegisterStartupScript("open","<script language=javascript>window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">正在获取数据，请稍等！......</span>');window.open('../analyse/RealData.aspx?"+condition+"&timeid="+System.DateTime.Now.ToString()+"','main');</script>");
+						this.Page.RegisterStartupScript("open","<script language=javascript>window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">正在获取数据，请稍等！......</span>');window.open('../analyse/RealData.aspx?"+parameter+"&timeid="+System.DateTime.Now.ToString()+"','main');</script>");
 					}
 					break;
 				case 1:
-					string condition3=this.Webcalendar1.Value.ToString()+" "+this.DropDownList1.SelectedItem.Text.ToString()+":00:00";
-					string condition4=this.Webcalendar2.Value.ToString()+" "+this.DropDownList2.SelectedItem.Text.ToString()+":59:59";
-					if(!checkdatetime(condition3,condition4))				
+					string rangestart=this.Webcalendar1.Value.ToString()+" "+this.DropDownList1.SelectedItem.Text.ToString()+":00:00";
+					string rangeend=this.Webcalendar2.Value.ToString()+" "+this.DropDownList2.SelectedItem.Text.ToString()+":59:59";
+					if(!checkdatetime(rangestart,rangeend))				
 						this.Page.RegisterStartupScript("err","<script language=javascript>window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">日期输入有误，请重新输入！......</span>');</script>");
 					else
 					{
-						condition="type=1";
+						parameter="type=1";
 						// A list that was never created and a list left empty by deletions both
 						// count as no stations chosen.
 						if(this.ViewState["listtbl"]==null)
@@ -440,17 +440,17 @@ namespace DataCheck.left
 							this.Page.RegisterStartupScript("error","<script language=javascript>alert(\"请先选择检测点！\");</script>");
 						else
 						{
-							string condition5=this.Webcalendar3.Value.ToString()+" "+this.Dropdownlist5.SelectedItem.Text.ToString()+":00:00";
-							if(!checkdatetime(condition5))
+							string datetime=this.Webcalendar3.Value.ToString()+" "+this.Dropdownlist5.SelectedItem.Text.ToString()+":00:00";
+							if(!checkdatetime(datetime))
 								this.Page.RegisterStartupScript("err","<script language=javascript>window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">日期输入有误，请重新输入！......</span>');</script>");
 							else
 							{
 								// The ordered list, including any moves up or down, is what
 								// RealData.aspx receives.
 								Session["rd_termlisttbl"]=(DataTable)this.ViewState["listtbl"];
-								condition=condition+"&datetime="+condition5;
+								parameter=parameter+"&datetime="+datetime;
 
-								this.Page.RegisterStartupScript("open","<script language=javascript>window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">正在获取数据，请稍等！......</span>');window.open('../analyse/RealData.aspx?"+condition+"&timeid="+System.DateTime.Now.ToString()+"','main');</script>");
+								this.Page.RegisterStartupScript("open","<script language=javascript>window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">正在获取数据，请稍等！......</span>');window.open('../analyse/RealData.aspx?"+parameter+"&timeid="+System.DateTime.Now.ToString()+"','main');</script>");
 							}
 						}
 					}
