@@ -230,27 +230,27 @@ namespace DataCheck.left
 		/// </summary>
 		private void Button1_Click(object sender, System.EventArgs e)
 		{
-			string sqlstr="";
+			string querystring="";
 
 			switch(DropDownList6.SelectedIndex)
 			{
 				case 0:
-					sqlstr="type=1";
-					sqlstr+="&measureid="+urlparam(Dropdownlist5.SelectedItem.Value.ToString());
-					sqlstr+="&date="+urlparam(Webcalendar3.Value.ToString());
+					querystring="type=1";
+					querystring+="&measureid="+urlparam(Dropdownlist5.SelectedItem.Value.ToString());
+					querystring+="&date="+urlparam(Webcalendar3.Value.ToString());
 	
 					break;
 				case 1:
-					sqlstr="type=2";
-					sqlstr+="&measureid="+urlparam(Dropdownlist5.SelectedItem.Value.ToString());
+					querystring="type=2";
+					querystring+="&measureid="+urlparam(Dropdownlist5.SelectedItem.Value.ToString());
 					// The range is widened to whole days: start at 00:00:00 of the first day and
 					// end at 23:59:59 of the last.
-					sqlstr+="&starttime="+urlparam(Webcalendar1.Value.ToString()+" 00:00:00");
-					sqlstr+="&endtime="+urlparam(Webcalendar2.Value.ToString()+" 23:59:59");
+					querystring+="&starttime="+urlparam(Webcalendar1.Value.ToString()+" 00:00:00");
+					querystring+="&endtime="+urlparam(Webcalendar2.Value.ToString()+" 23:59:59");
 				
 					break;
 				case 2:
-					sqlstr="type=3";
+					querystring="type=3";
 					// Both null (never built) and zero rows (all removed) mean no points chosen;
 					// the page stops with an alert instead of opening the analysis.
 					if(ViewState["listtbl"]==null)
@@ -266,11 +266,11 @@ namespace DataCheck.left
 					}
 
 					Session["measurelisttbl"]=(System.Data.DataTable)ViewState["listtbl"];
-					sqlstr+="&date="+urlparam(Webcalendar3.Value.ToString());
+					querystring+="&date="+urlparam(Webcalendar3.Value.ToString());
 
 					break;
 				case 3:					
-					sqlstr="type=4";
+					querystring="type=4";
 					if(ViewState["listtbl"]==null)
 					{
 						this.Page.RegisterStartupScript("error","<script language=javascript>alert(\"请先选择检测点！\");</script>");
@@ -284,14 +284,14 @@ namespace DataCheck.left
 					}
 
 					Session["measurelisttbl"]=(System.Data.DataTable)ViewState["listtbl"];
-					sqlstr+="&starttime="+urlparam(Webcalendar1.Value.ToString()+" 00:00:00");
-					sqlstr+="&endtime="+urlparam(Webcalendar2.Value.ToString()+" 23:59:59");
+					querystring+="&starttime="+urlparam(Webcalendar1.Value.ToString()+" 00:00:00");
+					querystring+="&endtime="+urlparam(Webcalendar2.Value.ToString()+" 23:59:59");
 					break;
 			}
 
 			// The "loading" text is written into the main frame first so it shows until the
 			// analysis page replaces it; the current time is added to make each URL unique.
-			this.Page.RegisterStartupScript("open","<script language=javascript>window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">正在获取数据，请稍等！......</span>');window.open('../analyse/dataanalyse.aspx?"+sqlstr.ToString()+"&time="+urlparam(System.DateTime.Now.ToString())+"','main');</script>");
+			this.Page.RegisterStartupScript("open","<script language=javascript>window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">正在获取数据，请稍等！......</span>');window.open('../analyse/dataanalyse.aspx?"+querystring+"&time="+urlparam(System.DateTime.Now.ToString())+"','main');</script>");
 
 		}
 
