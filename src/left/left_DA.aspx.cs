@@ -298,7 +298,7 @@ namespace DataCheck.left
 		private void btn_gadd_Click(object sender, System.EventArgs e)
 		{
 			DataBase db;
-			System.Data.DataTable tbl,tbl2;
+			System.Data.DataTable tbl,listtbl;
 			//sql server
 			string connstring = ConfigurationSettings.AppSettings["DBConn"];
 			db=new DataBase();
@@ -313,42 +313,42 @@ namespace DataCheck.left
 			{
 				sqlstr="select distinct measureid,measurename from measuresetting where groupid='"+groupid+"' and substring(measureid,5,2) = '01' order by measureid";
 				tbl=db.Get_Data(sqlstr);
-				tbl2=tbl.Copy();
+				listtbl=tbl.Copy();
 			}
 			else
 			{
 				// This table is the one held in ViewState, so new rows are appended to the
 				// existing list and keep the user's order.
-				tbl2=(System.Data.DataTable)ViewState["listtbl"];
-				string tmpvalue="";
-				for(int i=0;i<tbl2.Rows.Count;i++)
-					tmpvalue += "'"+tbl2.Rows[i][0].ToString().Replace("'","''")+"'"+",";
+				listtbl=(System.Data.DataTable)ViewState["listtbl"];
+				string measureids="";
+				for(int i=0;i<listtbl.Rows.Count;i++)
+					measureids += "'"+listtbl.Rows[i][0].ToString().Replace("'","''")+"'"+",";
 				// Builds a quoted list such as 'a','b' for NOT IN; the trailing comma is removed,
 				// and an empty list falls back to the query without NOT IN because "not in ()" is
 				// not valid SQL.
-				tmpvalue = tmpvalue.TrimEnd(',');
+				measureids = measureids.TrimEnd(',');
 
 				
-				if(tmpvalue=="")
+				if(measureids=="")
 					sqlstr="select distinct measureid,measurename from measuresetting where groupid='"+groupid+"' and substring(measureid,5,2) = '01' order by measureid";
 				else
-					sqlstr="select distinct measureid,measurename from measuresetting where groupid='"+groupid+"' and measureid not in ("+tmpvalue+") and substring(measureid,5,2) = '01' order by measureid";
+					sqlstr="select distinct measureid,measurename from measuresetting where groupid='"+groupid+"' and measureid not in ("+measureids+") and substring(measureid,5,2) = '01' order by measureid";
 
 				tbl=db.Get_Data(sqlstr);
 
 				
 				for(int i=0;i<tbl.Rows.Count;i++)
 				{
-					System.Data.DataRow ndr=tbl2.NewRow();
+					System.Data.DataRow ndr=listtbl.NewRow();
 					ndr[0]=tbl.Rows[i][0].ToString();
 					ndr[1]=tbl.Rows[i][1].ToString();
-					tbl2.Rows.Add(ndr);
+					listtbl.Rows.Add(ndr);
 				}
 
 			}
 			db.Close_Connection();
 
-			ViewState["listtbl"]=tbl2;
+			ViewState["listtbl"]=listtbl;
 
 			bindlistbox();
 		}
