@@ -249,13 +249,13 @@ namespace DataCheck.left
 
 		private void Button1_Click(object sender, System.EventArgs e)
 		{
-			string sqlstr;
+			string starttime;
 			// Each date is widened to whole days before checking, so picking the same date twice
 			// gives a valid one-day range.
-			sqlstr=Webcalendar1.Value.ToString()+" 00:00:00";
-			string sqlstr2=Webcalendar2.Value.ToString()+" 23:59:59";
+			starttime=Webcalendar1.Value.ToString()+" 00:00:00";
+			string endtime=Webcalendar2.Value.ToString()+" 23:59:59";
 
-			if(!checkdatetime(sqlstr,sqlstr2))
+			if(!checkdatetime(starttime,endtime))
 				this.Page.RegisterStartupScript("err","<script language=javascript>window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">日期输入有误，请重新输入！......</span>');</script>");
 			//开始日期必须小于等于结束日期
 			else
@@ -298,14 +298,14 @@ namespace DataCheck.left
 				}
 
 				Session["measurelisttbl"]=(System.Data.DataTable)ViewState["listtbl"];
-				sqlstr="starttime="+urlparam(Webcalendar1.Value.ToString());
-				sqlstr+="&endtime="+urlparam(Webcalendar2.Value.ToString());
+				string querystring="starttime="+urlparam(Webcalendar1.Value.ToString());
+				querystring+="&endtime="+urlparam(Webcalendar2.Value.ToString());
 				// class carries the position of the choice in Dropdownlist1, not its value, so
 				// reordering that list changes what is sent.
-				sqlstr+="&class="+Dropdownlist1.SelectedIndex.ToString();
-				sqlstr+="&num="+urlparam(TextBox1.Text);
+				querystring+="&class="+Dropdownlist1.SelectedIndex.ToString();
+				querystring+="&num="+urlparam(TextBox1.Text);
 			
-				this.Page.RegisterStartupScript("open","<script language=javascript>window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">正在获取数据，请稍等！......</span>');window.open('../analyse/dataanalyse2.aspx?"+sqlstr.ToString()+"&time="+urlparam(System.DateTime.Now.ToString())+"','main');</script>");
+				this.Page.RegisterStartupScript("open","<script language=javascript>window.parent.parent.main.document.write('<span style=\"color:red;font-size:9pt;\">正在获取数据，请稍等！......</span>');window.open('../analyse/dataanalyse2.aspx?"+querystring+"&time="+urlparam(System.DateTime.Now.ToString())+"','main');</script>");
 			}
 		}
 
