@@ -234,26 +234,26 @@ namespace DataCheck.left
 		//上移
 		private void btn_up_Click(object sender, System.EventArgs e)
 		{
-			DataTable listtbl;
+			DataTable termlist;
 			if(this.ViewState["termlist"]==null)
 			{
-				listtbl = new DataTable();
-				listtbl.Columns.Add("termid");
-				listtbl.Columns.Add("termname");
+				termlist = new DataTable();
+				termlist.Columns.Add("termid");
+				termlist.Columns.Add("termname");
 			}
 			else
 			{
 				// Rows are moved by the list box index: termlist is the table ListBox1 shows.
-				listtbl=(DataTable)this.ViewState["termlist"];
+				termlist=(DataTable)this.ViewState["termlist"];
 				if(ListBox1.SelectedIndex>=1)
 				{
-					DataRow tblrow=listtbl.NewRow();
-					tblrow[0]=listtbl.Rows[ListBox1.SelectedIndex][0].ToString();
-					tblrow[1]=listtbl.Rows[ListBox1.SelectedIndex][1].ToString();
-					listtbl.Rows.RemoveAt(ListBox1.SelectedIndex);
+					DataRow tblrow=termlist.NewRow();
+					tblrow[0]=termlist.Rows[ListBox1.SelectedIndex][0].ToString();
+					tblrow[1]=termlist.Rows[ListBox1.SelectedIndex][1].ToString();
+					termlist.Rows.RemoveAt(ListBox1.SelectedIndex);
 					// A copy is inserted because a DataRow that has been removed cannot be added
 					// back to its table.
-					listtbl.Rows.InsertAt(tblrow,ListBox1.SelectedIndex-1);
+					termlist.Rows.InsertAt(tblrow,ListBox1.SelectedIndex-1);
 
 					//当前的指标选中
 					ListBox1.SelectedIndex=ListBox1.SelectedIndex-1;
@@ -262,7 +262,7 @@ namespace DataCheck.left
 					this.Page.RegisterStartupScript("focus","<script language=javascript>document.all.item('ListBox1').options["+ListBox1.SelectedIndex.ToString()+"].selected=true;</script>");
 				}
 			}
-			this.ViewState["termlist"]=listtbl;
+			this.ViewState["termlist"]=termlist;
 			
 			bindlistbox();
 		}
@@ -270,31 +270,31 @@ namespace DataCheck.left
 		//下移
 		private void btn_down_Click(object sender, System.EventArgs e)
 		{
-			DataTable listtbl;
+			DataTable termlist;
 			if(this.ViewState["termlist"]==null)
 			{
-				listtbl = new DataTable();
-				listtbl.Columns.Add("termid");
-				listtbl.Columns.Add("termname");
+				termlist = new DataTable();
+				termlist.Columns.Add("termid");
+				termlist.Columns.Add("termname");
 			}
 			else
 			{
-				listtbl=(DataTable)this.ViewState["termlist"];
+				termlist=(DataTable)this.ViewState["termlist"];
 				// The last item cannot move down, so the index must be at most Count-2.
 				if(ListBox1.SelectedIndex>=0 && ListBox1.SelectedIndex<=ListBox1.Items.Count-2)
 				{
-					DataRow tblrow=listtbl.NewRow();
-					tblrow[0]=listtbl.Rows[ListBox1.SelectedIndex][0].ToString();
-					tblrow[1]=listtbl.Rows[ListBox1.SelectedIndex][1].ToString();
-					listtbl.Rows.RemoveAt(ListBox1.SelectedIndex);
-					listtbl.Rows.InsertAt(tblrow,ListBox1.SelectedIndex+1);	
+					DataRow tblrow=termlist.NewRow();
+					tblrow[0]=termlist.Rows[ListBox1.SelectedIndex][0].ToString();
+					tblrow[1]=termlist.Rows[ListBox1.SelectedIndex][1].ToString();
+					termlist.Rows.RemoveAt(ListBox1.SelectedIndex);
+					termlist.Rows.InsertAt(tblrow,ListBox1.SelectedIndex+1);	
 
 					//当前的指标选中
 					ListBox1.SelectedIndex=ListBox1.SelectedIndex+1;
 					this.Page.RegisterStartupScript("focus","<script language=javascript>document.all.item('ListBox1').options["+ListBox1.SelectedIndex.ToString()+"].selected=true;</script>");
 				}
 			}
-			this.ViewState["termlist"]=listtbl;
+			this.ViewState["termlist"]=termlist;
 			bindlistbox();
 		}
 
