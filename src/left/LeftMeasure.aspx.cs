@@ -31,10 +31,10 @@ namespace DataCheck.left
 			// Put user code to initialize the page here
 			if(!IsPostBack)
 			{
-				// Split with an empty separator array splits on whitespace, so only the date part
-				// of the converted DateTime is kept; the format follows the server culture.
-				Webcalendar1.Value=Convert.ToString(System.DateTime.Today.Date).Split(new char[0])[0];
-				Webcalendar2.Value=Convert.ToString(System.DateTime.Today.Date).Split(new char[0])[0];
+				// Split with no separator splits on whitespace, so only the date part of the
+				// DateTime string is kept; the format follows the server culture.
+				Webcalendar1.Value=System.DateTime.Today.Date.ToString().Split()[0];
+				Webcalendar2.Value=System.DateTime.Today.Date.ToString().Split()[0];
 				initlist();
 			}
 		}
