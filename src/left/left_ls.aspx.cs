@@ -518,7 +518,7 @@ namespace DataCheck.left
 		private DataTable get_measure(DataTable termlist,string datatype)
 		{
 			DataBase mydb=null;
-			string tablename,strcon;
+			string strcon;
 			DataTable dt=new DataTable();
 			string sql,termids;
 			int i;
