@@ -24,7 +24,6 @@ namespace DataCheck
         {
             string cmd;
             DataTable rsdt;
-            DataTable retdt;
 
 
 
@@ -56,8 +55,7 @@ namespace DataCheck
             cmd += " order by measureid,colldatetime";
 
             rsdt = DB.Get_Data(cmd);
-            retdt = rsdt;
-            return retdt;
+            return rsdt;
         }
 
         //流量日报表
@@ -65,7 +63,6 @@ namespace DataCheck
         {
             string cmd;
             DataTable rsdt;
-            DataTable retdt;
             string mlistSQL = "";
             for (int i = 0; i <= MeasureDT.Rows.Count - 1; i++)
             {
@@ -96,8 +93,7 @@ namespace DataCheck
 
 
             rsdt = DB.Get_Data(cmd);
-            retdt = rsdt;
-            return retdt;
+            return rsdt;
         }
 
         //间歇流量报表
