@@ -29,7 +29,6 @@ namespace DataCheck
         {
             string cmd = "";
            DataTable rsdt;
-           DataTable returndt;
             // Defaults to 10 rows unless app_data_config holds AlertInfoSize; a non-numeric value
             // there makes int.Parse throw.
             int num = 10;
@@ -52,8 +51,7 @@ namespace DataCheck
             cmd += ") as a order by measureid,colldatetime desc";
 
             rsdt = DB.Get_Data(cmd);
-            returndt = rsdt;
-            return returndt;
+            return rsdt;
         }
         //根据设备编号和日期修改报警状态
         public Boolean SetAlertOK(string measureid, System.DateTime colldatetime)
