@@ -135,10 +135,9 @@ namespace DataCheck.operdb
 
 		public static bool AddNew(measureclass newmea)
 		{
-			string str, strSQL;
-			str = "insert into measuresetting (MeasureID,MeasureName,GroupID,address,GPS_X," + 
+			string strSQL;
+			strSQL = "insert into measuresetting (MeasureID,MeasureName,GroupID,address,GPS_X," + 
 				"GPS_Y) Values (@MeasureID, @MeasureName, @GroupID, @Address, @GPS_X, @GPS_Y)";
-			strSQL = str;
 			if(!execute(strSQL, Param("@MeasureID", newmea.MeasureID), Param("@MeasureName", newmea.MeasureName),
 				Param("@GroupID", newmea.GroupID), Param("@Address", newmea.Address),
 				Param("@GPS_X", newmea.GPS_X), Param("@GPS_Y", newmea.GPS_Y)))

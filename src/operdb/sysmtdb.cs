@@ -150,8 +150,7 @@ namespace DataCheck.operdb
 		{
 			string strSQL, strtemp;
 			int i;
-			strtemp = "insert into DC_userinfo (username, account, pws) Values (@UserName, @Account, @Pws)";
-			strSQL = strtemp;
+			strSQL = "insert into DC_userinfo (username, account, pws) Values (@UserName, @Account, @Pws)";
 			if(!execute(strSQL, Param("@UserName",argNew.username.Trim()), Param("@Account",argNew.account.Trim()),
 				Param("@Pws",argNew.pws.Trim()))) return false;
 			for (i=0;i<numRight.Length;i++)
