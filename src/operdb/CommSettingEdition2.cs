@@ -431,7 +431,7 @@ namespace DataCheck.operdb
                 string strErrMessage = paraErrMessage.Value.ToString();
                 if (strErrMessage.Length !=0)
                 {
-                    string strErr = "»ñÈ¡ÖÕ¶Ë²»³É¹Š£¡"+strErrMessage.ToString();
+                    string strErr = "»ñÈ¡ÖÕ¶Ë²»³É¹Š£¡"+strErrMessage;
                     throw new Exception(strErr);
                 }
                 qTerm.TermID = strTermID;
@@ -480,7 +480,6 @@ namespace DataCheck.operdb
             catch (Exception err)
             {
                 string strErr = err.Message.ToString();
-                string serr = strErr;
                 throw;
             }
             finally
@@ -606,7 +605,6 @@ namespace DataCheck.operdb
                 string strErrMessage = paraErrMessage.Value.ToString();
                 if (strErrMessage.Length !=0)
                 {
-                    string strErr = strErrMessage.ToString();
                     return false;
                 }
             }
@@ -850,7 +848,6 @@ namespace DataCheck.operdb
                 string strErrMessage = paraErrMessage.Value.ToString();
                 if (strErrMessage.Length !=0)
                 {
-                    string strErr = strErrMessage.ToString();
                     return false;
                 }
             }
@@ -922,7 +919,6 @@ namespace DataCheck.operdb
                         // The install date is always today, sent as a "yyyy-MM-dd" string into a
                         // DateTime parameter, so the time part is midnight.
                         paraInstallDate.Value = System.DateTime.Now.ToString("yyyy-MM-dd");
-                        string s = paraInstallDate.Value.ToString();
                         paraInstallAddr.Value = dtTerm.Rows[i][3].ToString();
                         paraNewMobileNo.Value = dtTerm.Rows[i][4].ToString();
                         paraNewCommID.Value = strCommID;
@@ -1309,7 +1305,6 @@ namespace DataCheck.operdb
                     string strErrMessage = paraErrMessage.Value.ToString();
                     if (strErrMessage.Length !=0)
                     {
-                        string strErr = strErrMessage.ToString();
                         // A non-empty @ErrMessage from the procedure counts as failure for this
                         // row and ends the whole save.
                         return false;
