@@ -262,16 +262,16 @@ namespace DataCheck.operdb
         /**//// <summary>
         /// Í¨¹ýÖÕ¶Ë±àºÅ·µ»ŒÖÕ¶ËŽ«¸ÐÆ÷ÐÅÏ¢
         /// </summary>
-        /// <param name="strTermID"> string ÖÕ¶Ë±àºÅ</param>
+        /// <param name="strCommID"> string ÖÕ¶Ë±àºÅ</param>
         /// <returns> DataTable ŽúÐÞžÄÖÕ¶ËµÄŽ«¸ÐÆ÷ÐÅÏ¢±í</returns>
-        public DataTable get_Term_Detail_select(string strTermID)
+        public DataTable get_Term_Detail_select(string strCommID)
         {
             String strCon = ConfigurationSettings.AppSettings["DBConn"];
             SqlConnection myConn = new SqlConnection( strCon );
-            // The terminal ID argument is matched against the CommID column. A null argument is
+            // The host ID argument is matched against the CommID column. A null argument is
             // bound as an empty string.
             SqlDataAdapter myCommand = new SqlDataAdapter("select * from terminalsetting where CommID=@CommID", myConn);
-            myCommand.SelectCommand.Parameters.Add("@CommID",SqlDbType.VarChar).Value = strTermID ?? "";
+            myCommand.SelectCommand.Parameters.Add("@CommID",SqlDbType.VarChar).Value = strCommID ?? "";
 
             DataTable myTable = new DataTable();
             myCommand.Fill(myTable);
