@@ -1238,9 +1238,9 @@ namespace DataCheck.operdb
         /**//// <summary>
         /// °ŽÖÕ¶Ë±àºÅµ¯³öŽ«¸ÐÆ÷⎯ºÅºÍÐÅºÅ¶Ë¿ÚºÅ
         /// </summary>
-        /// <param name="strPortID"> string ÖÕ¶Ë±àºÅ</param>
+        /// <param name="strTermID"> string ÖÕ¶Ë±àºÅ</param>
         /// <returns> msgbox º¯ÊýÏÔÊŸÊÇ·ñŽæÔÚ</returns>
-        public DataTable Query_Meter_PortID_by_TermID(string strPortID)
+        public DataTable Query_Meter_PortID_by_TermID(string strTermID)
         {
             String strCon = ConfigurationSettings.AppSettings["DBConn"];
             SqlConnection myConn = new SqlConnection( strCon );
@@ -1250,7 +1250,7 @@ namespace DataCheck.operdb
             //ÍùÊýŸÝ¿âÌá½»²éÑ¯ÇëÇó¡£œ«œá¹ûÉú³ÉÒ»žödataadapter¶ÔÏó¡£¿ªÊŒÀ©Õ¹adoÊý¾Ý¿â³ÌÐòŒÜ¹¹¡£
             //²éÑ¯µÃ³öºó£¬°Ñdataadapter¶ÔÏó(ÀïÃæµÄme³Ô¡£)Ìîµœ¡°ÊýŸÝ¿âÐÐ¡±ÀïÃæ
             SqlDataAdapter myCommand = new SqlDataAdapter(strCmd, myConn);
-            myCommand.SelectCommand.Parameters.Add("@TermID",SqlDbType.VarChar).Value = strPortID ?? "";
+            myCommand.SelectCommand.Parameters.Add("@TermID",SqlDbType.VarChar).Value = strTermID ?? "";
 
             //Éú³ÉÊýŸÝ¿âÐÐ£¢Éú³ÉDataTable¶ÔÏó「¿ÒÔ¿Ä´x  -^©¼Ä      X XX^»á¸Ä×ÛºÏÓÅŒÊýŸÝ¿â¹ÜÀí
             //ÃèÊö ŽÓÊýŸÝÔŽ¶ÔÏóÖÐœøÐÐ¿ÉŒÆËãÊýŸÝµÄÖ»¶Á¡¢Ç°œøÊýŸÝÁ÷¡£ ÎÄ±Ÿ API Reference
