@@ -1,9 +1,9 @@
 namespace DataCheck.setingclass
 {
 	/// <summary>
-	/// Class1 的摘要说明。
+	/// metersetclass 的摘要说明。
 	/// </summary>
-	public class Class1
+	public class metersetclass
 	{
 		/// <summary>
 		/// These fields are private with no accessors, so nothing outside this class can read or
@@ -14,7 +14,7 @@ namespace DataCheck.setingclass
 		private string MeterType;
 		private string Manu;
 		private string InstallDate;
-		public Class1()
+		public metersetclass()
 		{
 			
 		}
