@@ -38,8 +38,8 @@ namespace DataCheck
 					isright=false;
 				else
 				{
-					ac=account.Value.ToString();
-					pw=pwd.Value.ToString();
+					ac=account.Value;
+					pw=pwd.Value;
 					isright=usercheck(ac,pw);
 				}
 			}

@@ -90,7 +90,7 @@ namespace DataCheck.operdb
 			try{
 				System.Data.SqlClient.SqlDataReader sqlRdr = cmd.ExecuteReader();
 				while(sqlRdr.Read())
-					hashTable.Add(sqlRdr.GetString(0).Trim().ToString(),sqlRdr.GetInt32(1).ToString().Trim());
+					hashTable.Add(sqlRdr.GetString(0).Trim(),sqlRdr.GetInt32(1).ToString().Trim());
 				sqlRdr.Close();
 			}
 			finally{
