@@ -75,13 +75,13 @@ namespace DataCheck.operdb
 		/// <summary>
 		/// 判断通讯主机编号是否已存在
 		/// </summary>
-		/// <param name="IsCommID">操作命令</param>
+		/// <param name="strCmd">操作命令</param>
 		/// <returns>通讯主机编号是否已存在</returns>
-		public static int IsCommIDExisted(string IsCommID)
+		public static int IsCommIDExisted(string strCmd)
 		{
 			// The argument is complete SQL text and must return a single int, for example a Count
 			// query.
-			SqlCommand cmd = new SqlCommand(IsCommID, Global.myConnection);
+			SqlCommand cmd = new SqlCommand(strCmd, Global.myConnection);
 			cmd.Connection.Open();
 			int count;
 			try

@@ -119,10 +119,10 @@ namespace DataCheck.operdb
 		/// Runs a caller-built count query; the scalar must be an int or the cast throws, and only
 		/// SqlException maps to -1.
 		/// </summary>
-		public static int IsCommIDTermIDExisted(string IsCommIDTermID)
+		public static int IsCommIDTermIDExisted(string strCmd)
 		{
 			System.Data.SqlClient.SqlCommand cmd = new System.Data.SqlClient.SqlCommand(
-				IsCommIDTermID , Global.myConnection);
+				strCmd , Global.myConnection);
 			cmd.Connection.Open();
 			int i;
 			try{
