@@ -228,9 +228,9 @@ namespace DataCheck.operdb
             myCommand.CommandType = System.Data.CommandType.StoredProcedure;
             myCommand.CommandText ="sp_Del_TermID_at_Adding";
   
-            SqlParameter paraCommID = myCommand.Parameters.Add("@strTermID",SqlDbType.VarChar);
-            paraCommID.Direction = ParameterDirection.Input;
-            paraCommID.Value = delTermID;
+            SqlParameter paraTermID = myCommand.Parameters.Add("@strTermID",SqlDbType.VarChar);
+            paraTermID.Direction = ParameterDirection.Input;
+            paraTermID.Value = delTermID;
 
             SqlParameter paraErr = myCommand.Parameters.Add("@Err",SqlDbType.Int);
             paraErr.Direction = ParameterDirection.Output;
