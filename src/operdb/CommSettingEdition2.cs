@@ -874,7 +874,7 @@ namespace DataCheck.operdb
             string strErrMessage="";
 
             String strCon = ConfigurationSettings.AppSettings["DBConn"];
-            SqlConnection myConn2 = new SqlConnection( strCon );
+            SqlConnection myConn = new SqlConnection( strCon );
 
 
             // Every row is inserted with the same strCommID, which ties all the new terminals to
@@ -885,7 +885,7 @@ namespace DataCheck.operdb
                 {
                     try
                     {
-                        SqlCommand myCommand  = myConn2.CreateCommand();
+                        SqlCommand myCommand  = myConn.CreateCommand();
                         myCommand.CommandType = System.Data.CommandType.StoredProcedure;
                         myCommand.CommandText ="sp_Add_New_Term";
 
@@ -929,7 +929,7 @@ namespace DataCheck.operdb
 
                         // The same connection object is reopened on every row, and the finally
                         // block closes it again before the next row.
-                        myConn2.Open();
+                        myConn.Open();
                         myCommand.ExecuteNonQuery();
 
                 
@@ -948,7 +948,7 @@ namespace DataCheck.operdb
                     }
                     finally
                     {
-                        myConn2.Close();
+                        myConn.Close();
                     }
 
                 }
