@@ -110,8 +110,8 @@ namespace DataCheck.analyse
                 
 				string[] data =new string[3];
 				string datainfo="";
-				int days=CompareHour(start,end),k=0;
-				for(int i=0;i<=days;i++)
+				int hours=CompareHour(start,end),k=0;
+				for(int i=0;i<=hours;i++)
 				{
 					DateTime date=start.AddHours(i);
 					datainfo=datainfo + date.Hour.ToString() + ",";
@@ -335,10 +335,10 @@ namespace DataCheck.analyse
 				}
                 
 				string data="",datainfo="",dataname="";
-				int days=CompareHour(start,end);
+				int hours=CompareHour(start,end);
 				
 				int k=0;
-				for(int j=0;j<=days;j++)
+				for(int j=0;j<=hours;j++)
 				{
 					DateTime date=start.AddHours(j);
 					datainfo=datainfo + date.Hour.ToString() + ",";
@@ -347,7 +347,7 @@ namespace DataCheck.analyse
 				for(int i=0;i<=measurelist.Rows.Count-1;i++)
 				{
 					dataname+= measurelist.Rows[i][1].ToString() + ",";
-					for(int j=0;j<=days;j++)
+					for(int j=0;j<=hours;j++)
 					{
 						DateTime date=start.AddHours(j);
 						measurelist.Rows[i][j+2]="--";
@@ -530,19 +530,15 @@ namespace DataCheck.analyse
 		/// </summary>
 		private int CompareHour(DateTime starttime,DateTime endtime)
 		{
-			int countday=0;
 			TimeSpan ts=endtime-starttime;
-			countday=ts.Hours+ts.Days*24;
-			return countday;
+			return ts.Hours+ts.Days*24;
 		}
 		/// <summary>
 		/// 计算日期相差天数
 		/// </summary>
 		private int CompareDay(DateTime starttime,DateTime endtime)
 		{
-			int countday=0;
-			countday=(endtime-starttime).Days;
-			return countday;
+			return (endtime-starttime).Days;
 		}
 
         protected override void OnInit(EventArgs e)
