@@ -82,17 +82,16 @@ namespace DataCheck.analyse
 
 				// One id per selected point; an empty list still reaches Get_DA_Pressure, and the
 				// title below then reads as all points.
-				string[] measureit = new string[measurelist.Rows.Count];
+				string[] measureids = new string[measurelist.Rows.Count];
 				for (int i = 0; i <= measurelist.Rows.Count-1; i++)
-					measureit[i] = measurelist.Rows[i]["measureid"].ToString();
+					measureids[i] = measurelist.Rows[i]["measureid"].ToString();
 
 				//运行查询
 				Business business=new Business();
 				business.DB =db;
 				
 				//检索异常检测点
-				DataTable theDataTable_data = business.Get_DA_Pressure(measureit,DateTime.Parse(Request["starttime"]),DateTime.Parse(Request["endtime"]),Request["class"],decimal.Parse(Request["num"]));
-				DataTable theDataTable_view = theDataTable_data;
+				DataTable theDataTable_view = business.Get_DA_Pressure(measureids,DateTime.Parse(Request["starttime"]),DateTime.Parse(Request["endtime"]),Request["class"],decimal.Parse(Request["num"]));
 
 				//绑定显示控件
 				this.Session["AN_DA2_viewDT"] = theDataTable_view;
