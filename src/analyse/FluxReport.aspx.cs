@@ -268,15 +268,13 @@ namespace DataCheck.analyse
 				measurelist.Rows.Add(measurelist.NewRow());
 				measurelist.Rows[0][0] = measureid;
 
-				DataTable fluxtbl;
 				//执行查询
 
 				DateTime startday = DateTime.Parse(Request["starttime"].ToString());
 				DateTime endday = DateTime.Parse(Request["endtime"].ToString());
 
-				fluxtbl = fluxanalyse.FluxIntermitReport(measurelist,startday ,endday);
+				theDataTable_View = fluxanalyse.FluxIntermitReport(measurelist,startday ,endday);
 
-				theDataTable_View = fluxtbl;
 				// The raw result table is renamed in place; the four remaining columns must come
 				// back in start time, start value, end time, end value order.
 				theDataTable_View.Columns.Remove("measureid");
