@@ -183,7 +183,7 @@ namespace DataCheck.analyse
 				{
 					// Integer division puts about 11 labelled ticks on the X axis. With 101 slots
 					// the interval is 10, so slots 0, 10, ..., 100 get labels.
-					interval  = int.Parse((((iCount - 1)/10).ToString()));//默认分11个显示区间
+					interval  = (iCount - 1)/10;//默认分11个显示区间
 
 					//取得每个X坐标
 					for(int i = 0 ;i <=iCount-1; i++)
@@ -347,10 +347,7 @@ namespace DataCheck.analyse
 		/// </summary>
 		private int CollCount(DateTime starttime,DateTime endtime,int iCycle)
 		{
-			int iRet = 0;
-			iRet = int.Parse(Math.Ceiling((endtime - starttime).TotalSeconds / iCycle).ToString());
-
-			return iRet;
+			return int.Parse(Math.Ceiling((endtime - starttime).TotalSeconds / iCycle).ToString());
 		}
 
 		#endregion
