@@ -114,8 +114,8 @@ namespace DataCheck.analyse
 				DateTime starttime = DateTime.Parse(Request["starttime"]);
 				DateTime endtime = DateTime.Parse(Request["endtime"]);
 
-				string[] measeid = new string[]{measureid};
-				DataTable dtSource = business.Get_PressureDetails(measeid,starttime,endtime);
+				string[] measureids = new string[]{measureid};
+				DataTable dtSource = business.Get_PressureDetails(measureids,starttime,endtime);
 
 				string sql = "select measureid,colldatetime,n_num from measureoutalert where measureid='" + SqlText(measureid) +
 					"' and colldatetime between '" + starttime.ToString("yyyy-MM-dd HH:mm:ss") + "' and '" + endtime.ToString("yyyy-MM-dd HH:mm:ss") + 
@@ -127,7 +127,7 @@ namespace DataCheck.analyse
 					"' order by measureid,collstarttime";
 				DataTable dtBreak = db.Get_Data(sql);
 
-				double[] Limits = business.Get_Limits(measeid);
+				double[] Limits = business.Get_Limits(measureids);
 				sql = "select name from datatype_config where id='" + SqlText(Request["datatype"]) + "'";
 				DataTable dt_name = db.Get_Data(sql);
 
@@ -139,7 +139,7 @@ namespace DataCheck.analyse
 				   时间    数值
 				   10:00   100    //10:00和10:20时之间时通讯正常 
 				*/
-				int iCycle = business.Get_CollCycle(measeid);
+				int iCycle = business.Get_CollCycle(measureids);
 				if(iCycle<=0)
 					throw new Exception("获取检测量的采样周期错误！");
 				if(Request["datatype"]=="06")
@@ -205,10 +205,10 @@ namespace DataCheck.analyse
 						}
 					}
 				}
-				DataTable dt_source = dt_chart.Copy();
-				dt_source.Columns.RemoveAt(0);
-				dt_source.Columns[0].ColumnName="时间";
-				dt_source.Columns[1].ColumnName="数值";
+				DataTable dt_view = dt_chart.Copy();
+				dt_view.Columns.RemoveAt(0);
+				dt_view.Columns[0].ColumnName="时间";
+				dt_view.Columns[1].ColumnName="数值";
 				#endregion 
 				
 				if(Limits[0]==0)
@@ -242,7 +242,7 @@ namespace DataCheck.analyse
 				{
 					dr["measurename"] = dr["measurename"].ToString() + dr["c_unit"].ToString();
 				}
-				Session["or_viewdt"] = dt_source;
+				Session["or_viewdt"] = dt_view;
 				
 
 				db.Close_Connection();
@@ -504,20 +504,16 @@ namespace DataCheck.analyse
 
 		private int comparetime(DateTime time1,DateTime time2)
 		{
-			int iReturn = 0;
 			//返回两个时间相差的秒数
 			TimeSpan span;
 			span = time2 - time1;
-			iReturn = (int)Math.Ceiling(span.TotalSeconds);
-			return iReturn;
+			return (int)Math.Ceiling(span.TotalSeconds);
 		}
 
 		//计算有多少个采样数
 		private int CollCount(DateTime starttime,DateTime endtime,int iCycle)
 		{
-			int ireturn = 0;
-			ireturn = int.Parse(Math.Ceiling((endtime-starttime).TotalSeconds/iCycle).ToString());
-			return ireturn;
+			return int.Parse(Math.Ceiling((endtime-starttime).TotalSeconds/iCycle).ToString());
 		}
 
 		private string SqlText(string value)
