@@ -64,11 +64,11 @@ namespace DataCheck.analyse
 				business = new Business();
 				business.DB = db;
 
-				string[] measeid = new string[]{Request["measureid"]};
+				string[] measureids = new string[]{Request["measureid"]};
 
 				DateTime starttime = DateTime.Parse(Request["date"].ToString());
 				DateTime endtime =  DateTime.Parse(Request["date"].ToString()).AddDays(1);
-				DataTable dtSource = business.Get_PressureDetails(measeid,starttime,endtime.AddSeconds(-1));
+				DataTable dtSource = business.Get_PressureDetails(measureids,starttime,endtime.AddSeconds(-1));
 
 				string sql = "select measureid,colldatetime,n_num from measureoutalert where measureid='" + SqlText(Request["measureid"]) +
 					"' and colldatetime between '" +  starttime.ToString("yyyy-MM-dd HH:mm:ss") + "' and '" + endtime.AddSeconds(-1).ToString("yyyy-MM-dd HH:mm:ss") + 
@@ -87,7 +87,7 @@ namespace DataCheck.analyse
 				   10:00   100        200
 				   10:05              201
 				*/
-				int iCycle = business.Get_CollCycle(measeid);
+				int iCycle = business.Get_CollCycle(measureids);
 				if(iCycle<=0)
 					throw new Exception("获取检测量的采样周期错误！");
 				int iCount = CollCount(starttime,endtime,iCycle);//得到预计的数据量			
@@ -100,7 +100,7 @@ namespace DataCheck.analyse
 				dt_result.Columns.Add("n_num");
 			
 				double maxValue=0;//用于没有取得上下限和最大压力时补上,同时保证了最大压力值必须大于该值
-				double[] Limits = business.Get_Limits(measeid);//存的界限值表中取得上下限值和最大值
+				double[] Limits = business.Get_Limits(measureids);//存的界限值表中取得上下限值和最大值
 				while(i<dtSource.Rows.Count && (dtSource.Rows.Count>0 && tempid!=dtSource.Rows[i][0].ToString()) )
 				{
 					tempid = dtSource.Rows[i][0].ToString();
@@ -195,9 +195,7 @@ namespace DataCheck.analyse
 		//计算有多少个采样数
 		private int CollCount(DateTime starttime,DateTime endtime,int iCycle)
 		{
-			int ireturn = 0;
-			ireturn = int.Parse(Math.Ceiling((endtime-starttime).TotalSeconds/iCycle).ToString());
-			return ireturn;
+			return int.Parse(Math.Ceiling((endtime-starttime).TotalSeconds/iCycle).ToString());
 		}
 
 		private string SqlText(string value)
