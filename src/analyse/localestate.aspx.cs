@@ -140,7 +140,7 @@ namespace DataCheck.analyse
                 DataTable dt_name = db.Get_Data(str);
                 // The datatype id must match a row in datatype_config. Otherwise Rows[0] throws
                 // and the catch below reports a run error.
-                string measurename2 = dt_name.Rows[0][0].ToString();
+                string measuretypename = dt_name.Rows[0][0].ToString();
                 //------------------------------补全采样数据
                 //应该有的采样时间间隔,采样时间
                 int iCycle = biz.Get_CollCycle(termids);
@@ -161,7 +161,7 @@ namespace DataCheck.analyse
                 dt.Columns.Add("colldatetime");
                 dt.Columns.Add("n_num");
 
-                string measureid3 = "";
+                string curmeasureid = "";
 
                 //获取最大值的变量
                 double flt_max = 0; 
@@ -170,14 +170,14 @@ namespace DataCheck.analyse
                 // breaks when the id changes.
                 while (i < dt_pressdetails.Rows.Count && dt_pressdetails.Rows.Count > 0)
                 {
-                    measureid3 = dt_pressdetails.Rows[i][0].ToString();	//当前检测点
+                    curmeasureid = dt_pressdetails.Rows[i][0].ToString();	//当前检测点
 
-                    DateTime starttime3 = starttime;//开始采样时间
+                    DateTime slottime = starttime;//开始采样时间
                     int j = 0;
 		
                     while (i < dt_pressdetails.Rows.Count)
                     {
-                        if (measureid3 != dt_pressdetails.Rows[i][0].ToString()) 
+                        if (curmeasureid != dt_pressdetails.Rows[i][0].ToString()) 
                             break;//下一检测点
                         // Rows whose column 3 is not "1" are copied with their own timestamp and
                         // are not aligned. Only flagged rows go through slot snapping.
@@ -197,34 +197,34 @@ namespace DataCheck.analyse
                         else 
                         {
                             //判断如果开始采样时间大于等于查询结束时间，则跳过此数据
-                            if (starttime3 >= endtime) 
+                            if (slottime >= endtime) 
                                 i++;
                             else if (i < dt_pressdetails.Rows.Count)
                             {
-                                // Snapped samples use the half-open window [starttime3, starttime3
+                                // Snapped samples use the half-open window [slottime, slottime
                                 // + iCycle). A matching sample is stored at the slot time, not at
                                 // its own time. With iCycle = 300, the 10:00:00 slot takes a
                                 // sample from 10:02:10 and stores it as 10:00:00. The next slot
                                 // then starts at 10:05:00, so each slot keeps at most one sample.
-                                if (starttime3 <= DateTime.Parse(dt_pressdetails.Rows[i][1].ToString())
-                                    && DateTime.Parse(dt_pressdetails.Rows[i][1].ToString()) < starttime3.AddSeconds(iCycle * 1))
+                                if (slottime <= DateTime.Parse(dt_pressdetails.Rows[i][1].ToString())
+                                    && DateTime.Parse(dt_pressdetails.Rows[i][1].ToString()) < slottime.AddSeconds(iCycle * 1))
                                 {
                                     DataRow dr = dt.NewRow();
                                     dr[0] = measureid;
-                                    dr[1] = starttime3.ToString("yyyy-MM-dd HH:mm:ss");
+                                    dr[1] = slottime.ToString("yyyy-MM-dd HH:mm:ss");
                                     dr[2] = dt_pressdetails.Rows[i][2].ToString();
                                     if (limits[0] == 0 && flt_max < double.Parse(dt_pressdetails.Rows[i][2].ToString())) flt_max = Math.Ceiling(double.Parse(dt_pressdetails.Rows[i][2].ToString()));
                                     dt.Rows.Add(dr);
                                     i++;
-                                    starttime3 = starttime3.AddSeconds(iCycle * 1);
+                                    slottime = slottime.AddSeconds(iCycle * 1);
                                 }
-                                else if (starttime3 > DateTime.Parse(dt_pressdetails.Rows[i][1].ToString())) 
+                                else if (slottime > DateTime.Parse(dt_pressdetails.Rows[i][1].ToString())) 
                                     i++;
                                 else
-                                    starttime3 = starttime3.AddSeconds(iCycle * 1);
+                                    slottime = slottime.AddSeconds(iCycle * 1);
                             }
                             else
-                                starttime3 = starttime3.AddSeconds(iCycle * 1);
+                                slottime = slottime.AddSeconds(iCycle * 1);
                         }
                     }
                 }
@@ -254,7 +254,7 @@ namespace DataCheck.analyse
                 }
                 //----------------------------------------------
                 ((HtmlContainerControl)td_termname).InnerHtml = "检测量: " + measurename;
-                ((HtmlContainerControl)td_measurename).InnerHtml = "检测量类别: " + measurename2;
+                ((HtmlContainerControl)td_measurename).InnerHtml = "检测量类别: " + measuretypename;
                 ((HtmlContainerControl)td_datetime).InnerHtml = "时间:" + starttime.ToString("yyyy-MM-dd") + " -- " + endtime.ToString("yyyy-MM-dd");
 
                 // Limits index 0 is the chart maximum, index 1 the upper line and index 2 the
@@ -315,7 +315,7 @@ namespace DataCheck.analyse
                 //------------------------------取得检测点的基本信息
                 string str;
                 DataTable listtbl = (DataTable)Session["or_listtbl"];
-                string[] parr;
+                string[] measureids;
                 string measurename = "";
                 DataTable maintbl = new DataTable();
                 maintbl.Columns.Add("时间");
@@ -333,21 +333,21 @@ namespace DataCheck.analyse
                 // point.
                 measureid = measureid.TrimEnd(',');
                 measurename = measurename.TrimEnd(',');
-                parr = measureid.Split(',');
+                measureids = measureid.Split(',');
                 DateTime starttime = DateTime.Parse(Request["starttime"]);
                 DateTime endtime = DateTime.Parse(Request["endtime"]);
 
-                DataTable dt_pressdetails = biz.Get_PressureDetails(parr,starttime,endtime);				//所有检测点的数据
+                DataTable dt_pressdetails = biz.Get_PressureDetails(measureids,starttime,endtime);				//所有检测点的数据
 
-                double[] limits = biz.Get_Limits(parr);							//所有检测点的上下限
+                double[] limits = biz.Get_Limits(measureids);							//所有检测点的上下限
 
                 //------------------------------检测点类型				
                 str = "select name from datatype_config where id='" + (Request["datatype"] ?? "").Replace("'", "''") + "'";
                 DataTable dt_name = db.Get_Data(str);
-                string measurename2 = dt_name.Rows[0][0].ToString();
+                string measuretypename = dt_name.Rows[0][0].ToString();
                 //------------------------------补全采样数据
                 //应该有的采样时间间隔,采样时间
-                int iCycle = biz.Get_CollCycle(parr);
+                int iCycle = biz.Get_CollCycle(measureids);
                 if (iCycle <= 0)
                     throw new Exception("获取检测量的采样周期错误！");
                 if (Request["datatype"] == "06") //如果此检测点是单体漏液检测量，则数据上传为1小时
@@ -373,31 +373,31 @@ namespace DataCheck.analyse
                 dt.Columns.Add("measureid");
                 dt.Columns.Add("colldatetime");
                 dt.Columns.Add("n_num");
-                string measureid3 = "";
+                string curmeasureid = "";
 
                 //获取最大值的变量
                 double flt_max = 0;
                 // The outer loop runs once per point group. The inner loop leaves i on the first
-                // row of the next point, whose id differs from measureid3.
-                while (i < dt_pressdetails.Rows.Count && dt_pressdetails.Rows.Count > 0 && measureid3 != dt_pressdetails.Rows[i][0].ToString())
+                // row of the next point, whose id differs from curmeasureid.
+                while (i < dt_pressdetails.Rows.Count && dt_pressdetails.Rows.Count > 0 && curmeasureid != dt_pressdetails.Rows[i][0].ToString())
                 {
-                    measureid3 = dt_pressdetails.Rows[i][0].ToString();				//当前检测点
+                    curmeasureid = dt_pressdetails.Rows[i][0].ToString();				//当前检测点
 
-                    DateTime starttime3 = starttime;			//开始采样时间
+                    DateTime slottime = starttime;			//开始采样时间
                     int j = 0;
                     while (i < dt_pressdetails.Rows.Count)
                     {
-                        if (measureid3 != dt_pressdetails.Rows[i][0].ToString())
+                        if (curmeasureid != dt_pressdetails.Rows[i][0].ToString())
                         {
                             break;
                         }
                         //开始采样时间超过查询结束时间的情况
-                        if (starttime3 >= endtime)
+                        if (slottime >= endtime)
                             i++;
                         else if (i < dt_pressdetails.Rows.Count && dt_pressdetails.Rows[i][3].ToString() != "1")
                         {
                             DataRow dr = dt.NewRow();
-                            dr[0] = measureid3;
+                            dr[0] = curmeasureid;
                             dr[1] = DateTime.Parse(dt_pressdetails.Rows[i][1].ToString()).ToString("yyyy-MM-dd HH:mm:ss");
                             dr[2] = dt_pressdetails.Rows[i][2].ToString();
                             if (limits[0] == 0 && flt_max < double.Parse(dt_pressdetails.Rows[i][2].ToString())) flt_max = Math.Ceiling(double.Parse(dt_pressdetails.Rows[i][2].ToString()));
@@ -406,35 +406,35 @@ namespace DataCheck.analyse
                         }
                         else if (i < dt_pressdetails.Rows.Count)
                         {
-                            if (starttime3 <= DateTime.Parse(dt_pressdetails.Rows[i][1].ToString())
-                                && DateTime.Parse(dt_pressdetails.Rows[i][1].ToString()) < starttime3.AddSeconds(iCycle * 1))
+                            if (slottime <= DateTime.Parse(dt_pressdetails.Rows[i][1].ToString())
+                                && DateTime.Parse(dt_pressdetails.Rows[i][1].ToString()) < slottime.AddSeconds(iCycle * 1))
                             {
                                 DataRow dr = dt.NewRow();
-                                dr[0] = measureid3;
-                                dr[1] = starttime3.ToString("yyyy-MM-dd HH:mm:ss");
+                                dr[0] = curmeasureid;
+                                dr[1] = slottime.ToString("yyyy-MM-dd HH:mm:ss");
                                 dr[2] = dt_pressdetails.Rows[i][2].ToString();
                                 if (limits[0] == 0 && flt_max < double.Parse(dt_pressdetails.Rows[i][2].ToString())) flt_max = Math.Ceiling(double.Parse(dt_pressdetails.Rows[i][2].ToString()));
                                 dt.Rows.Add(dr);
-                                // j counts slots in step with starttime3, so j equals (starttime3
+                                // j counts slots in step with slottime, so j equals (slottime
                                 // - starttime) / iCycle, which is the maintbl row for that slot.
-                                // Snapping only runs while starttime3 < endtime, which keeps j
+                                // Snapping only runs while slottime < endtime, which keeps j
                                 // below pcount.
-                                maintbl.Rows[j][measureid3] = dt_pressdetails.Rows[i][2].ToString();
+                                maintbl.Rows[j][curmeasureid] = dt_pressdetails.Rows[i][2].ToString();
                                 i++;
-                                starttime3 = starttime3.AddSeconds(iCycle * 1);
+                                slottime = slottime.AddSeconds(iCycle * 1);
                                 j++;
                             }
-                            else if (starttime3 > DateTime.Parse(dt_pressdetails.Rows[i][1].ToString()))
+                            else if (slottime > DateTime.Parse(dt_pressdetails.Rows[i][1].ToString()))
                                 i++;
                             else
                             {
-                                starttime3 = starttime3.AddSeconds(iCycle * 1);
+                                slottime = slottime.AddSeconds(iCycle * 1);
                                 j++;
                             }
                         }
                         else
                         {
-                            starttime3 = starttime3.AddSeconds(iCycle * 1);
+                            slottime = slottime.AddSeconds(iCycle * 1);
                             j++;
                         }
                     }
@@ -446,7 +446,7 @@ namespace DataCheck.analyse
                 }
                 //----------------------------------------------
                 ((HtmlContainerControl)td_termname).InnerHtml = "检测量: " + measurename;
-                ((HtmlContainerControl)td_measurename).InnerHtml = "检测量类型: " + measurename2;
+                ((HtmlContainerControl)td_measurename).InnerHtml = "检测量类型: " + measuretypename;
                 ((HtmlContainerControl)td_datetime).InnerHtml = "时间:" + starttime.ToString("yyyy-MM-dd") + " -- " + endtime.ToString("yyyy-MM-dd");
 
                 Session["or_max"] = limits[0];
@@ -487,7 +487,7 @@ namespace DataCheck.analyse
             if (days < 1)
                 days = 1;
             DataTable sourcedt = ((DataTable)Session["or_sourcedt"]).Clone();
-            DataTable datadt = ((DataTable)Session["or_outdt"]).Clone();
+            DataTable outdt = ((DataTable)Session["or_outdt"]).Clone();
             DataTable breakdt = ((DataTable)Session["or_breakdt"]).Clone();
             // The chart gets every days-th sample: rows 0, days, 2·days, and so on. With 90 rows
             // over 3 days, ceil(90/3) = 30 rows are drawn. The alert rows are thinned the same
@@ -495,7 +495,7 @@ namespace DataCheck.analyse
             for (int j = 0; j < Math.Ceiling((double)((DataTable)Session["or_sourcedt"]).Rows.Count / (double)days); j++)
                 sourcedt.ImportRow(((DataTable)Session["or_sourcedt"]).Rows[j * days]);
             for (int j = 0; j < Math.Ceiling((double)((DataTable)Session["or_outdt"]).Rows.Count / (double)days); j++)
-                datadt.ImportRow(((DataTable)Session["or_outdt"]).Rows[j * days]);
+                outdt.ImportRow(((DataTable)Session["or_outdt"]).Rows[j * days]);
 
             // Gap rows are thinned the same way, from row 0. With 7 rows and days = 2,
             // ceil(7/2) = 4, so rows 0, 2, 4 and 6 are imported.
@@ -511,7 +511,7 @@ namespace DataCheck.analyse
 
             Chat1.DataName = (DataTable)Session["or_namedt"];
             Chat1.DataSource = sourcedt;
-            Chat1.DataOut = datadt;
+            Chat1.DataOut = outdt;
             Chat1.DataBreak = breakdt;
             Chat1.ListView = true;
             Chat1.Color = new String[10] { "#000080", "#FF1493", "#1C6A0E", "#CD853F", "#008B8B", "#0067bb", "#8B0000", "#FFD700", "#FF00FF", "#FFB6C1" };
