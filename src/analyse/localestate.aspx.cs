@@ -207,7 +207,7 @@ namespace DataCheck.analyse
                                 // sample from 10:02:10 and stores it as 10:00:00. The next slot
                                 // then starts at 10:05:00, so each slot keeps at most one sample.
                                 if (slottime <= DateTime.Parse(dt_pressdetails.Rows[i][1].ToString())
-                                    && DateTime.Parse(dt_pressdetails.Rows[i][1].ToString()) < slottime.AddSeconds(iCycle * 1))
+                                    && DateTime.Parse(dt_pressdetails.Rows[i][1].ToString()) < slottime.AddSeconds(iCycle))
                                 {
                                     DataRow dr = dt.NewRow();
                                     dr[0] = measureid;
@@ -216,15 +216,15 @@ namespace DataCheck.analyse
                                     if (limits[0] == 0 && flt_max < double.Parse(dt_pressdetails.Rows[i][2].ToString())) flt_max = Math.Ceiling(double.Parse(dt_pressdetails.Rows[i][2].ToString()));
                                     dt.Rows.Add(dr);
                                     i++;
-                                    slottime = slottime.AddSeconds(iCycle * 1);
+                                    slottime = slottime.AddSeconds(iCycle);
                                 }
                                 else if (slottime > DateTime.Parse(dt_pressdetails.Rows[i][1].ToString())) 
                                     i++;
                                 else
-                                    slottime = slottime.AddSeconds(iCycle * 1);
+                                    slottime = slottime.AddSeconds(iCycle);
                             }
                             else
-                                slottime = slottime.AddSeconds(iCycle * 1);
+                                slottime = slottime.AddSeconds(iCycle);
                         }
                     }
                 }
@@ -253,9 +253,9 @@ namespace DataCheck.analyse
                     }
                 }
                 //----------------------------------------------
-                ((HtmlContainerControl)td_termname).InnerHtml = "检测量: " + measurename;
-                ((HtmlContainerControl)td_measurename).InnerHtml = "检测量类别: " + measuretypename;
-                ((HtmlContainerControl)td_datetime).InnerHtml = "时间:" + starttime.ToString("yyyy-MM-dd") + " -- " + endtime.ToString("yyyy-MM-dd");
+                td_termname.InnerHtml = "检测量: " + measurename;
+                td_measurename.InnerHtml = "检测量类别: " + measuretypename;
+                td_datetime.InnerHtml = "时间:" + starttime.ToString("yyyy-MM-dd") + " -- " + endtime.ToString("yyyy-MM-dd");
 
                 // Limits index 0 is the chart maximum, index 1 the upper line and index 2 the
                 // lower line.
@@ -407,7 +407,7 @@ namespace DataCheck.analyse
                         else if (i < dt_pressdetails.Rows.Count)
                         {
                             if (slottime <= DateTime.Parse(dt_pressdetails.Rows[i][1].ToString())
-                                && DateTime.Parse(dt_pressdetails.Rows[i][1].ToString()) < slottime.AddSeconds(iCycle * 1))
+                                && DateTime.Parse(dt_pressdetails.Rows[i][1].ToString()) < slottime.AddSeconds(iCycle))
                             {
                                 DataRow dr = dt.NewRow();
                                 dr[0] = curmeasureid;
@@ -421,20 +421,20 @@ namespace DataCheck.analyse
                                 // below pcount.
                                 maintbl.Rows[j][curmeasureid] = dt_pressdetails.Rows[i][2].ToString();
                                 i++;
-                                slottime = slottime.AddSeconds(iCycle * 1);
+                                slottime = slottime.AddSeconds(iCycle);
                                 j++;
                             }
                             else if (slottime > DateTime.Parse(dt_pressdetails.Rows[i][1].ToString()))
                                 i++;
                             else
                             {
-                                slottime = slottime.AddSeconds(iCycle * 1);
+                                slottime = slottime.AddSeconds(iCycle);
                                 j++;
                             }
                         }
                         else
                         {
-                            slottime = slottime.AddSeconds(iCycle * 1);
+                            slottime = slottime.AddSeconds(iCycle);
                             j++;
                         }
                     }
@@ -445,9 +445,9 @@ namespace DataCheck.analyse
                     limits[0] = flt_max;
                 }
                 //----------------------------------------------
-                ((HtmlContainerControl)td_termname).InnerHtml = "检测量: " + measurename;
-                ((HtmlContainerControl)td_measurename).InnerHtml = "检测量类型: " + measuretypename;
-                ((HtmlContainerControl)td_datetime).InnerHtml = "时间:" + starttime.ToString("yyyy-MM-dd") + " -- " + endtime.ToString("yyyy-MM-dd");
+                td_termname.InnerHtml = "检测量: " + measurename;
+                td_measurename.InnerHtml = "检测量类型: " + measuretypename;
+                td_datetime.InnerHtml = "时间:" + starttime.ToString("yyyy-MM-dd") + " -- " + endtime.ToString("yyyy-MM-dd");
 
                 Session["or_max"] = limits[0];
                 // A multi-point chart draws no upper or lower limit lines and gets empty alert and
@@ -520,21 +520,17 @@ namespace DataCheck.analyse
         private int comparetime(DateTime time1, DateTime time2)
         {
             TimeSpan ts;
-            int seconds = 0;
             ts = time2 - time1;
             // The difference is rounded up to whole seconds, so 1.2 s counts as 2.
-            seconds = (int)(Math.Ceiling(ts.TotalSeconds));
-            return seconds;
+            return (int)(Math.Ceiling(ts.TotalSeconds));
         }
 
         //应该采样的次数
         private int CollCount(DateTime starttime, DateTime endtime, int iCycle)
         {
-            int iCount = 0;
             // This is the number of sampling slots, rounded up. One day at iCycle = 300 gives
             // 86400/300 = 288. A range of 1000 s at 300 gives 4.
-            iCount = int.Parse(Math.Ceiling((endtime - starttime).TotalSeconds / iCycle).ToString());
-            return iCount;
+            return int.Parse(Math.Ceiling((endtime - starttime).TotalSeconds / iCycle).ToString());
         }
 		#region Web 窗体设计器生成的代码
 		override protected void OnInit(EventArgs e)
