@@ -191,8 +191,7 @@ namespace DataCheck.analyse
 									if(measureid=="06"||measureid=="07")
 									{
 										DataRow[] row=viewtable.Select("hour='"+rt.ToString("yyyy-MM-dd HH:00:00")+"'");
-										DataRow newrow=row[0];
-										newrow[measureid]=rtabledata.Rows[i][2].ToString();
+										row[0][measureid]=rtabledata.Rows[i][2].ToString();
 									}
 									else
 									{
@@ -211,8 +210,7 @@ namespace DataCheck.analyse
 									if(measureid=="06"||measureid=="07")
 									{
 										DataRow[] row=viewtable.Select("hour='"+rt.ToString("yyyy-MM-dd HH:00:00")+"'");
-										DataRow newrow=row[0];
-										newrow[measureid]=rtabledata.Rows[i][2].ToString();
+										row[0][measureid]=rtabledata.Rows[i][2].ToString();
 									}
 									i=i+1;
 								}
@@ -356,8 +354,7 @@ namespace DataCheck.analyse
 									// Hourly measures go to the terminal's first row, since this
 									// view spans a single hour.
 									DataRow[] row=viewtable.Select("termname='"+termid+"'");
-									DataRow newrow=row[0];
-									newrow[measureid]=rtabledata.Rows[i][2].ToString();
+									row[0][measureid]=rtabledata.Rows[i][2].ToString();
 								}
 								else
 								{
@@ -373,8 +370,7 @@ namespace DataCheck.analyse
 								if(measureid=="06"||measureid=="07")
 								{
 									DataRow[] row=viewtable.Select("termname='"+termid+"'");
-									DataRow newrow=row[0];
-									newrow[measureid]=rtabledata.Rows[i][2].ToString();
+									row[0][measureid]=rtabledata.Rows[i][2].ToString();
 								}
 								i=i+1;
 							}
@@ -471,18 +467,14 @@ namespace DataCheck.analyse
 		private int comparetime(DateTime time1,DateTime time2)
 		{
 			TimeSpan timespan;
-			int spantime=0;
 			timespan=time2-time1;
-			spantime=(int)Math.Ceiling(timespan.TotalSeconds);
-			return spantime;
+			return (int)Math.Ceiling(timespan.TotalSeconds);
 		}
 		//计算采样数
 		private int CollCount(DateTime starttime,DateTime endtime,int iCycle)
 		{
-			int vCount=0;
 			// Rounds up partial cycles; for example 3599 s at a 300 s cycle gives 12 samples.
-			vCount=int.Parse(Math.Ceiling((endtime-starttime).TotalSeconds/iCycle).ToString());
-			return vCount;		
+			return int.Parse(Math.Ceiling((endtime-starttime).TotalSeconds/iCycle).ToString());
 		}
 		//获取查询后显示的数据
 		private DataTable createviewtable(DataTable viewtable)
@@ -615,8 +607,8 @@ namespace DataCheck.analyse
 						// valid.
 						for(int i=idtype.Length-1;i>=0;i--)
 						{
-							if(idtype[i].ToString()!="")
-								e.Item.Cells[int.Parse(idtype[i].ToString())+2].RowSpan=num;
+							if(idtype[i]!="")
+								e.Item.Cells[int.Parse(idtype[i])+2].RowSpan=num;
 						}
 
 					}
@@ -625,8 +617,8 @@ namespace DataCheck.analyse
 						e.Item.Cells.RemoveAt(e.Item.Cells.Count-1);
 						for(int i=idtype.Length-1;i>=0;i--)
 						{
-							if(idtype[i].ToString()!="")
-								e.Item.Cells.RemoveAt(int.Parse(idtype[i].ToString())+2);
+							if(idtype[i]!="")
+								e.Item.Cells.RemoveAt(int.Parse(idtype[i])+2);
 						}
 						// Continuation rows lose the spanned cells that the group's first row
 						// already covers.
