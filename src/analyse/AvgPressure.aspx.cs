@@ -155,7 +155,7 @@ namespace DataCheck.analyse
 						TextBox c_textbox = new TextBox();
 						c_textbox.ID = "txt_num_" + i.ToString();
 						c_textbox.CssClass = "textinput";
-						c_textbox.Attributes.Add("onkeypress","txt_onkeypress('" + c_textbox.ID.ToString() + "')");
+						c_textbox.Attributes.Add("onkeypress","txt_onkeypress('" + c_textbox.ID + "')");
 						c_cell.Controls.Add(c_textbox);
 						c_row.Controls.Add(c_cell);
 						
@@ -166,7 +166,7 @@ namespace DataCheck.analyse
 						c_textbox.ID = "txt_tag_" + i.ToString();
 						c_textbox.CssClass = "textinput";
 						c_textbox.MaxLength = 2;
-						c_textbox.Attributes.Add("onkeypress","txt_onkeypress2('" + c_textbox.ID.ToString() + "')");
+						c_textbox.Attributes.Add("onkeypress","txt_onkeypress2('" + c_textbox.ID + "')");
 						c_cell.Controls.Add(c_textbox);
 						c_row.Controls.Add(c_cell);
                         
@@ -285,7 +285,7 @@ namespace DataCheck.analyse
 			DataBase dbobj;
 			string strconn;
 			string strsql;
-			string colldatetime = Request["date"] + " " + TextBox1.Text.ToString();
+			string colldatetime = Request["date"] + " " + TextBox1.Text;
 			
 			dbobj = new DataBase();
 			strconn = System.Configuration.ConfigurationSettings.AppSettings["DBConn"];
@@ -304,7 +304,7 @@ namespace DataCheck.analyse
 			}
 			catch
 			{
-				this.Page.RegisterStartupScript("onclick","<script language=javascript>alert('添加失败！您输入的时间：" +  jsstring(TextBox1.Text.ToString()) + " 不正确，请重新输入！');</script>"); 
+				this.Page.RegisterStartupScript("onclick","<script language=javascript>alert('添加失败！您输入的时间：" +  jsstring(TextBox1.Text) + " 不正确，请重新输入！');</script>"); 
 				dbobj.Close_Connection();
 				dbobj = null;
 				return false;
@@ -316,7 +316,7 @@ namespace DataCheck.analyse
 
 				if(ndt.Rows.Count>0)
 				{
-					this.Page.RegisterStartupScript("onclick","<script language=javascript>alert('添加失败！您输入的时间：" +  jsstring(TextBox1.Text.ToString()) + " 已经存在，请重新输入！');</script>"); 
+					this.Page.RegisterStartupScript("onclick","<script language=javascript>alert('添加失败！您输入的时间：" +  jsstring(TextBox1.Text) + " 已经存在，请重新输入！');</script>"); 
 					dbobj.Close_Connection();
 					dbobj = null;
 					return false;
@@ -403,7 +403,7 @@ namespace DataCheck.analyse
 			{
 				string strsql;
 				int n = measureDT.Rows.Count;
-				int i = int.Parse(hdn_selectid.Value.ToString());
+				int i = int.Parse(hdn_selectid.Value);
 
 				string num = Request.Form["txt_num_" + i.ToString()].ToString();
 				string tag = Request.Form["txt_tag_" + i.ToString()].ToString();
