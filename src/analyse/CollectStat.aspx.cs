@@ -188,7 +188,7 @@ namespace DataCheck.analyse
           }
   					// Split() with no arguments breaks on whitespace, so this keeps only the date
   					// part of the stored date and time text.
-  					dr[0] = dt.Rows[i][0].ToString().Split()[0].ToString();
+  					dr[0] = dt.Rows[i][0].ToString().Split()[0];
 					dr[1] = dt.Rows[i][1].ToString();
 					dr[2] = dt.Rows[i][2].ToString();
 					dr[3] = n_ap.ToString();
