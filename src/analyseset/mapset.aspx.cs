@@ -231,12 +231,10 @@ namespace DataCheck.analyseset
 			BLL.DB = db;
 
 			
-			string[] whichset = BLL.Get_RegionMeasureID(Request["regionid"]);
+			string[] measureids = BLL.Get_RegionMeasureID(Request["regionid"]);
 
 
-			DataTable dt = new DataTable() ;
-
-			dt = BLL.Get_Map(whichset);
+			DataTable dt = BLL.Get_Map(measureids);
 			
 			db.Close_Connection();
 			db = null;
@@ -298,8 +296,7 @@ namespace DataCheck.analyseset
 		{
 			int i,length;
 			int v;
-			char[] ch = new char[str.Length];
-			ch = str.ToCharArray();
+			char[] ch = str.ToCharArray();
 			length = 0;
 			
 			for(i=0;i<=ch.Length-1;i++)
