@@ -158,21 +158,21 @@ namespace DataCheck.analyse
 								totalnum += (decimal)fluxtbl_day.Rows[i]["num"];
 							}
 							//添加合计行
-							DataRow newrow2 = theDataTable_View.NewRow();
+							DataRow totalrow = theDataTable_View.NewRow();
 							// The total row has an empty date so it stands apart from the daily
 							// rows at the end of the table.
-							newrow2[0] = "";
-							newrow2[1] = totalnum.ToString();
-							theDataTable_View.Rows.Add(newrow2);
+							totalrow[0] = "";
+							totalrow[1] = totalnum.ToString();
+							theDataTable_View.Rows.Add(totalrow);
 						}
 
 						this.td_title.InnerText = "流量按日累计汇总表";
 						this.td_datetime.InnerText = "时间范围：" + startday.ToString("yyyy-MM-dd") + " -- " + endday.ToString("yyyy-MM-dd");
 						break;
 					case "1":
-						DateTime startday2 = DateTime.Parse(Request["starttime"].ToString());
-						DateTime endday2 = DateTime.Parse(Request["endtime"].ToString());
-						theDataTable_View = fluxanalyse.FluxHourReport(measurelist,startday2 ,endday2);
+						DateTime starttime = DateTime.Parse(Request["starttime"].ToString());
+						DateTime endtime = DateTime.Parse(Request["endtime"].ToString());
+						theDataTable_View = fluxanalyse.FluxHourReport(measurelist,starttime ,endtime);
 
 						// measureid is dropped before renaming, so the time column is index 0 and
 						// the total column index 1 afterwards.
@@ -187,12 +187,12 @@ namespace DataCheck.analyse
 								totalnum += (decimal)theDataTable_View.Rows[i][1];
 
 							//添加合计行
-							DataRow newrow3 = theDataTable_View.NewRow();
-							newrow3[1] = totalnum.ToString();
-							theDataTable_View.Rows.Add(newrow3);
+							DataRow totalrow = theDataTable_View.NewRow();
+							totalrow[1] = totalnum.ToString();
+							theDataTable_View.Rows.Add(totalrow);
 						}
 						this.td_title.InnerText = "流量按时累计汇总表";
-						this.td_datetime.InnerText = "时间范围：" + startday2.ToString("yyyy-MM-dd HH") + "时 -- " + endday2.ToString("yyyy-MM-dd HH")+"时";
+						this.td_datetime.InnerText = "时间范围：" + starttime.ToString("yyyy-MM-dd HH") + "时 -- " + endtime.ToString("yyyy-MM-dd HH")+"时";
 						break;
 					default:
 						break;
