@@ -1,4 +1,4 @@
-<%@ Page language="c#" Codebehind="WebForm1.aspx.cs" AutoEventWireup="false" Inherits="DataCheck.maintain.measuresetting" %>
+<%@ Page language="c#" Codebehind="MeasureSetting.aspx.cs" AutoEventWireup="false" Inherits="DataCheck.maintain.measuresetting" %>
 <!DOCTYPE HTML PUBLIC "-//W3C//DTD HTML 4.0 Transitional//EN">
 <html>
 <head>
