@@ -460,13 +460,13 @@ namespace DataCheck.system
 		private void AddDefaultData(DataGridItemEventArgs e,int intCreatingRow)
 		{
 			DataTable dtComm = (DataTable)Session["Setting_dtComm"];
-			((TableRow)e.Item).Cells[0].Text = dtComm.Rows[intCreatingRow][0].ToString();
-			((TextBox)(((TableRow)e.Item).Cells[1] as WebControl).Controls[0]).Text = dtComm.Rows[intCreatingRow][1].ToString();
-			((TextBox)(((TableRow)e.Item).Cells[2] as WebControl).Controls[0]).Text = dtComm.Rows[intCreatingRow][2].ToString();
-			((TextBox)(((TableRow)e.Item).Cells[3] as WebControl).Controls[0]).Text = dtComm.Rows[intCreatingRow][3].ToString();
-			((TextBox)(((TableRow)e.Item).Cells[4] as WebControl).Controls[0]).Text = dtComm.Rows[intCreatingRow][4].ToString();
-			((TextBox)(((TableRow)e.Item).Cells[5] as WebControl).Controls[0]).Text = dtComm.Rows[intCreatingRow][5].ToString();
-			((TextBox)(((TableRow)e.Item).Cells[6] as WebControl).Controls[0]).Text = dtComm.Rows[intCreatingRow][6].ToString();
+			e.Item.Cells[0].Text = dtComm.Rows[intCreatingRow][0].ToString();
+			((TextBox)e.Item.Cells[1].Controls[0]).Text = dtComm.Rows[intCreatingRow][1].ToString();
+			((TextBox)e.Item.Cells[2].Controls[0]).Text = dtComm.Rows[intCreatingRow][2].ToString();
+			((TextBox)e.Item.Cells[3].Controls[0]).Text = dtComm.Rows[intCreatingRow][3].ToString();
+			((TextBox)e.Item.Cells[4].Controls[0]).Text = dtComm.Rows[intCreatingRow][4].ToString();
+			((TextBox)e.Item.Cells[5].Controls[0]).Text = dtComm.Rows[intCreatingRow][5].ToString();
+			((TextBox)e.Item.Cells[6].Controls[0]).Text = dtComm.Rows[intCreatingRow][6].ToString();
 
 		}//private void AddDefaultData(System.Web.UI.WebControls.DataGridItemEventArgs e,int intCreatingRow)
 
@@ -481,13 +481,13 @@ namespace DataCheck.system
 			DataCheck.operdb.structComm[] arrComm = new DataCheck.operdb.structComm[this.dgComm.Items.Count];
 			for(int i = 0;i<this.dgComm.Items.Count;i++)
 			{
-				arrComm[i].CommID = ((TableRow)this.dgComm.Items[i]).Cells[0].Text;
-				arrComm[i].CommName = ((TextBox)(((TableRow)this.dgComm.Items[i]).Cells[1] as WebControl).Controls[0]).Text.ToString().Trim();
-				arrComm[i].MobileNo = ((TextBox)(((TableRow)this.dgComm.Items[i]).Cells[2] as WebControl).Controls[0]).Text.ToString().Trim();
-				arrComm[i].ComPortID = ((TextBox)(((TableRow)this.dgComm.Items[i]).Cells[3] as WebControl).Controls[0]).Text.ToString().Trim();
-				arrComm[i].CommSpeed = Convert.ToDecimal(((TextBox)(((TableRow)this.dgComm.Items[i]).Cells[4] as WebControl).Controls[0]).Text.ToString().Trim());
-				arrComm[i].ReceiveCycle = Convert.ToDecimal(((TextBox)(((TableRow)this.dgComm.Items[i]).Cells[5] as WebControl).Controls[0]).Text.ToString().Trim());
-				arrComm[i].Note = ((TextBox)(((TableRow)this.dgComm.Items[i]).Cells[6] as WebControl).Controls[0]).Text.ToString().Trim();
+				arrComm[i].CommID = this.dgComm.Items[i].Cells[0].Text;
+				arrComm[i].CommName = ((TextBox)this.dgComm.Items[i].Cells[1].Controls[0]).Text.ToString().Trim();
+				arrComm[i].MobileNo = ((TextBox)this.dgComm.Items[i].Cells[2].Controls[0]).Text.ToString().Trim();
+				arrComm[i].ComPortID = ((TextBox)this.dgComm.Items[i].Cells[3].Controls[0]).Text.ToString().Trim();
+				arrComm[i].CommSpeed = Convert.ToDecimal(((TextBox)this.dgComm.Items[i].Cells[4].Controls[0]).Text.ToString().Trim());
+				arrComm[i].ReceiveCycle = Convert.ToDecimal(((TextBox)this.dgComm.Items[i].Cells[5].Controls[0]).Text.ToString().Trim());
+				arrComm[i].Note = ((TextBox)this.dgComm.Items[i].Cells[6].Controls[0]).Text.ToString().Trim();
 			}//for(int i = 0;i<this.dgComm.Items.Count;i++)
 			arrComm = myCommdb.AddComm(arrComm);
 			// Rows saved before a failed one are not rolled back here; the grid stays in edit mode
@@ -536,7 +536,7 @@ namespace DataCheck.system
 					for(int j = 1;j<=6;j++)
 					{
 						//把textbox中的数据存储到相应字段中
-						dtComm.Rows[i][j] = ((TextBox)(((TableRow)this.dgComm.Items[i]).Cells[j] as WebControl).Controls[0]).Text.ToString();
+						dtComm.Rows[i][j] = ((TextBox)this.dgComm.Items[i].Cells[j].Controls[0]).Text.ToString();
 					}//for(int j = 1;j<=6;j++)
 				}//for(int i =0;i<this.dgComm.Items.Count;i++)
 				
@@ -582,10 +582,10 @@ namespace DataCheck.system
 					// loop is skipped.
 					for (int i = 1; i <= 6; i++)
 					{
-						((TableRow)e.Item).Cells[i].Controls.Clear();
+						e.Item.Cells[i].Controls.Clear();
 						TextBox text = new TextBox();
 						text.Width = Unit.Pixel(85);
-						((TableRow)e.Item).Cells[i].Controls.Add(text);
+						e.Item.Cells[i].Controls.Add(text);
 					}
 					// dgComm_ItemCreated runs again when the grid is rebuilt from view state on
 					// postback, before any DataBind, so this guard keeps intCreatingRow from
@@ -605,10 +605,10 @@ namespace DataCheck.system
 				{		
 					for (int i = 1; i <= 6; i++)
 					{
-						((TableRow)e.Item).Cells[i].Controls.Clear();
+						e.Item.Cells[i].Controls.Clear();
 						Label label = new Label();
 						label.Width = Unit.Pixel(85);
-						((TableRow)e.Item).Cells[i].Controls.Add(label);
+						e.Item.Cells[i].Controls.Add(label);
 					}//for (int i = 1; i <= 6; i++)
 					AddData(e,intCreatingRow);
 					intCreatingRow++;
@@ -625,7 +625,7 @@ namespace DataCheck.system
 					// always the source.
 					for (int i = 0; i < 7; i++)
 					{	
-						((TableRow)e.Item).Cells[i].Text = HttpUtility.HtmlEncode(dtLogComm.Rows[0][i].ToString());
+						e.Item.Cells[i].Text = HttpUtility.HtmlEncode(dtLogComm.Rows[0][i].ToString());
 					}//for (int i = 0; i < 7; i++)
 				}//if (itemType == ListItemType.EditItem)
 			}// if((string)Session["Setting_flagAddingComm"] == "dtLogComm")
@@ -637,13 +637,13 @@ namespace DataCheck.system
 				if (itemType == ListItemType.EditItem || itemType == ListItemType.Item || itemType == ListItemType.AlternatingItem)//增加处于edit
 				{
 					DataTable dtLogComm = (DataTable)Session["Setting_dtLogComm"];
-					((TableRow)e.Item).Cells[0].Text = dtLogComm.Rows[intCreatingRow][0].ToString();
-					((TableRow)e.Item).Cells[1].Text = HttpUtility.HtmlEncode(dtLogComm.Rows[intCreatingRow][1].ToString());
-					((TableRow)e.Item).Cells[2].Text = HttpUtility.HtmlEncode(dtLogComm.Rows[intCreatingRow][2].ToString());
-					((TableRow)e.Item).Cells[3].Text = HttpUtility.HtmlEncode(dtLogComm.Rows[intCreatingRow][3].ToString());			
-					((TableRow)e.Item).Cells[4].Text = HttpUtility.HtmlEncode(dtLogComm.Rows[intCreatingRow][4].ToString());			
-					((TableRow)e.Item).Cells[5].Text = HttpUtility.HtmlEncode(dtLogComm.Rows[intCreatingRow][5].ToString());			
-					((TableRow)e.Item).Cells[6].Text = HttpUtility.HtmlEncode(dtLogComm.Rows[intCreatingRow][6].ToString());			
+					e.Item.Cells[0].Text = dtLogComm.Rows[intCreatingRow][0].ToString();
+					e.Item.Cells[1].Text = HttpUtility.HtmlEncode(dtLogComm.Rows[intCreatingRow][1].ToString());
+					e.Item.Cells[2].Text = HttpUtility.HtmlEncode(dtLogComm.Rows[intCreatingRow][2].ToString());
+					e.Item.Cells[3].Text = HttpUtility.HtmlEncode(dtLogComm.Rows[intCreatingRow][3].ToString());			
+					e.Item.Cells[4].Text = HttpUtility.HtmlEncode(dtLogComm.Rows[intCreatingRow][4].ToString());			
+					e.Item.Cells[5].Text = HttpUtility.HtmlEncode(dtLogComm.Rows[intCreatingRow][5].ToString());			
+					e.Item.Cells[6].Text = HttpUtility.HtmlEncode(dtLogComm.Rows[intCreatingRow][6].ToString());			
 				}
 			}//if((string)Session["Setting_flagAddingComm"] == "saved_dgTerm")
 			
@@ -655,13 +655,13 @@ namespace DataCheck.system
 		private void AddData(DataGridItemEventArgs e,int intCreatingRow)
 		{
 			DataTable dtComm = (DataTable)Session["Setting_dtComm"];
-			((TableRow)e.Item).Cells[0].Text = dtComm.Rows[intCreatingRow][0].ToString();
-			((TableRow)e.Item).Cells[1].Text = HttpUtility.HtmlEncode(dtComm.Rows[intCreatingRow][1].ToString());
-			((TableRow)e.Item).Cells[2].Text = HttpUtility.HtmlEncode(dtComm.Rows[intCreatingRow][2].ToString());
-			((TableRow)e.Item).Cells[3].Text = HttpUtility.HtmlEncode(dtComm.Rows[intCreatingRow][3].ToString());
-			((TableRow)e.Item).Cells[4].Text = HttpUtility.HtmlEncode(dtComm.Rows[intCreatingRow][4].ToString());
-			((TableRow)e.Item).Cells[5].Text = HttpUtility.HtmlEncode(dtComm.Rows[intCreatingRow][5].ToString());
-			((TableRow)e.Item).Cells[6].Text = HttpUtility.HtmlEncode(dtComm.Rows[intCreatingRow][6].ToString());
+			e.Item.Cells[0].Text = dtComm.Rows[intCreatingRow][0].ToString();
+			e.Item.Cells[1].Text = HttpUtility.HtmlEncode(dtComm.Rows[intCreatingRow][1].ToString());
+			e.Item.Cells[2].Text = HttpUtility.HtmlEncode(dtComm.Rows[intCreatingRow][2].ToString());
+			e.Item.Cells[3].Text = HttpUtility.HtmlEncode(dtComm.Rows[intCreatingRow][3].ToString());
+			e.Item.Cells[4].Text = HttpUtility.HtmlEncode(dtComm.Rows[intCreatingRow][4].ToString());
+			e.Item.Cells[5].Text = HttpUtility.HtmlEncode(dtComm.Rows[intCreatingRow][5].ToString());
+			e.Item.Cells[6].Text = HttpUtility.HtmlEncode(dtComm.Rows[intCreatingRow][6].ToString());
 		}//private void AddData(System.Web.UI.WebControls.DataGridItemEventArgs e,int intCreatingRow)
 
 		/// <summary>
@@ -671,12 +671,12 @@ namespace DataCheck.system
 		{
 			for(int i = 0;i<this.dgComm.Items.Count;i++)
 			{
-				string strCommName = ((TextBox)(((TableRow)this.dgComm.Items[i]).Cells[1] as WebControl).Controls[0]).Text.ToString();
-				string strMobileNo = ((TextBox)(((TableRow)this.dgComm.Items[i]).Cells[2] as WebControl).Controls[0]).Text.ToString();
-				string strComPortID = ((TextBox)(((TableRow)this.dgComm.Items[i]).Cells[3] as WebControl).Controls[0]).Text.ToString();
-				string strCommSpeed = ((TextBox)(((TableRow)this.dgComm.Items[i]).Cells[4] as WebControl).Controls[0]).Text.ToString();
-				string strReceiveCycle = ((TextBox)(((TableRow)this.dgComm.Items[i]).Cells[5] as WebControl).Controls[0]).Text.ToString();
-				string strNote = ((TextBox)(((TableRow)this.dgComm.Items[i]).Cells[6] as WebControl).Controls[0]).Text.ToString();
+				string strCommName = ((TextBox)this.dgComm.Items[i].Cells[1].Controls[0]).Text.ToString();
+				string strMobileNo = ((TextBox)this.dgComm.Items[i].Cells[2].Controls[0]).Text.ToString();
+				string strComPortID = ((TextBox)this.dgComm.Items[i].Cells[3].Controls[0]).Text.ToString();
+				string strCommSpeed = ((TextBox)this.dgComm.Items[i].Cells[4].Controls[0]).Text.ToString();
+				string strReceiveCycle = ((TextBox)this.dgComm.Items[i].Cells[5].Controls[0]).Text.ToString();
+				string strNote = ((TextBox)this.dgComm.Items[i].Cells[6].Controls[0]).Text.ToString();
 				// return_length counts one Chinese character as 2, per the message, so the name
 				// limit is 20 units, for example 10 Chinese characters.
 				if(myCommdb.return_length(strCommName) > 20 || myCommdb.return_length(strCommName) == 0)
@@ -744,7 +744,7 @@ namespace DataCheck.system
 					}//catch
 				}
 				else
-					((TextBox)(((TableRow)this.dgComm.Items[i]).Cells[4] as WebControl).Controls[0]).Text = "0";//保证为数据库输入
+					((TextBox)this.dgComm.Items[i].Cells[4].Controls[0]).Text = "0";//保证为数据库输入
 				if(strReceiveCycle.Length != 0 )
 				{
 					//判断是否是要求格式
@@ -760,7 +760,7 @@ namespace DataCheck.system
 					}//判断是否是整数
 				}
 				else
-					((TextBox)(((TableRow)this.dgComm.Items[i]).Cells[5] as WebControl).Controls[0]).Text = "0";
+					((TextBox)this.dgComm.Items[i].Cells[5].Controls[0]).Text = "0";
 				if(myCommdb.return_length(strNote) > 100)
 				{
 					this.Page.RegisterStartupScript("错误","<script>alert('错误：备注长度最多为100字符(长度：1中文=2英文)');</script>");
@@ -779,7 +779,7 @@ namespace DataCheck.system
 			//增加终端连接
 			if(e.CommandName == "AddDataLog")
 			{
-				string strSelectCommID = ((TableRow)e.Item).Cells[0].Text;
+				string strSelectCommID = e.Item.Cells[0].Text;
 				DataTable dtLog = new DataTable();
 				dtLog.Columns.Add("通讯主机编号");
 				dtLog.Columns.Add("通讯主机名称");
@@ -791,7 +791,7 @@ namespace DataCheck.system
 				DataTable dtComm = (DataTable)Session["Setting_dtComm"];
 				// The row is found by grid index, and the ID in the clicked cell is compared as a
 				// second check; on a mismatch dtLog stays empty and the grid binds with no rows.
-				DataRow DataRow = (DataRow)dtComm.Rows[e.Item.ItemIndex];
+				DataRow DataRow = dtComm.Rows[e.Item.ItemIndex];
 				DataRow drLog = dtLog.NewRow();
 				if(strSelectCommID == DataRow[0].ToString())
 				{
@@ -875,7 +875,7 @@ namespace DataCheck.system
 				for(int j = 2;j<5;j++)
 				{
 					//把textbox中的数据存储到相应字段中
-					dtTerm.Rows[i][j] = ((TextBox)(((TableRow)this.dgTerm.Items[i]).Cells[j] as WebControl).Controls[0]).Text.ToString();
+					dtTerm.Rows[i][j] = ((TextBox)this.dgTerm.Items[i].Cells[j].Controls[0]).Text.ToString();
 				}//for(int j = 2;j<5;j++)
 			}//for(int i =0;i<this.dgTerm.Items.Count;i++)
 
@@ -941,7 +941,7 @@ namespace DataCheck.system
 					for(int j = 2;j<5;j++)
 					{
 						//把textbox中的数据存储到相应字段中
-						dtTerm.Rows[i][j] = ((TextBox)(((TableRow)this.dgTerm.Items[i]).Cells[j] as WebControl).Controls[0]).Text.ToString();
+						dtTerm.Rows[i][j] = ((TextBox)this.dgTerm.Items[i].Cells[j].Controls[0]).Text.ToString();
 					}//for(int j = 2;j<5;j++)
 				}//for(int i =0;i<this.dgTerm.Items.Count;i++)
 
@@ -988,21 +988,21 @@ namespace DataCheck.system
 					// Save and delete read TextBoxes only from cells 2 to 4.
 					for (int i = 2; i <= 4; i++)//从1开始则删除列1被终结
 					{
-						((TableRow)e.Item).Cells[i].Controls.Clear();
+						e.Item.Cells[i].Controls.Clear();
 						TextBox text = new TextBox();
 						text.Width = Unit.Pixel(85);
-						((TableRow)e.Item).Cells[i].Controls.Add(text);
+						e.Item.Cells[i].Controls.Add(text);
 					}
 					// The same guard as in dgComm: on a postback the items are recreated from view
 					// state, and the session table may be shorter than the grid, for example right
 					// after a row was removed.
 					if( intCreatingRow < dtTerm.Rows.Count )
 					{
-						((TableRow)e.Item).Cells[0].Text = HttpUtility.HtmlEncode(dtTerm.Rows[intCreatingRow][0].ToString());
-						((TableRow)e.Item).Cells[1].Text = HttpUtility.HtmlEncode(dtTerm.Rows[intCreatingRow][1].ToString());
-						((TextBox)(((TableRow)e.Item).Cells[2] as WebControl).Controls[0]).Text = dtTerm.Rows[intCreatingRow][2].ToString();
-						((TextBox)(((TableRow)e.Item).Cells[3] as WebControl).Controls[0]).Text = dtTerm.Rows[intCreatingRow][3].ToString();
-						((TextBox)(((TableRow)e.Item).Cells[4] as WebControl).Controls[0]).Text = dtTerm.Rows[intCreatingRow][4].ToString();
+						e.Item.Cells[0].Text = HttpUtility.HtmlEncode(dtTerm.Rows[intCreatingRow][0].ToString());
+						e.Item.Cells[1].Text = HttpUtility.HtmlEncode(dtTerm.Rows[intCreatingRow][1].ToString());
+						((TextBox)e.Item.Cells[2].Controls[0]).Text = dtTerm.Rows[intCreatingRow][2].ToString();
+						((TextBox)e.Item.Cells[3].Controls[0]).Text = dtTerm.Rows[intCreatingRow][3].ToString();
+						((TextBox)e.Item.Cells[4].Controls[0]).Text = dtTerm.Rows[intCreatingRow][4].ToString();
 					}//if( intCreatingRow < dtTerm.Rows.Count ) 
 					intCreatingRow++;
 				}//if (itemType == ListItemType.EditItem || itemType == ListItemType.Item)
@@ -1018,17 +1018,17 @@ namespace DataCheck.system
 				{
 					for (int i = 2; i <= 4; i++)
 					{
-						((TableRow)e.Item).Cells[i].Controls.Clear();
+						e.Item.Cells[i].Controls.Clear();
 						Label label = new Label();
 						label.Width = Unit.Pixel(85);
-						((TableRow)e.Item).Cells[i].Controls.Add(label);
+						e.Item.Cells[i].Controls.Add(label);
 					}//for (int i = 2; i <= 4; i++)
 					DataTable dtTerm = (DataTable)Session["Setting_dtTerm"];
-					((TableRow)e.Item).Cells[0].Text = HttpUtility.HtmlEncode(dtTerm.Rows[intCreatingRow][0].ToString());
-					((TableRow)e.Item).Cells[1].Text = HttpUtility.HtmlEncode(dtTerm.Rows[intCreatingRow][1].ToString());
-					((TableRow)e.Item).Cells[2].Text = HttpUtility.HtmlEncode(dtTerm.Rows[intCreatingRow][2].ToString());
-					((TableRow)e.Item).Cells[3].Text = HttpUtility.HtmlEncode(dtTerm.Rows[intCreatingRow][3].ToString());
-					((TableRow)e.Item).Cells[4].Text = HttpUtility.HtmlEncode(dtTerm.Rows[intCreatingRow][4].ToString());
+					e.Item.Cells[0].Text = HttpUtility.HtmlEncode(dtTerm.Rows[intCreatingRow][0].ToString());
+					e.Item.Cells[1].Text = HttpUtility.HtmlEncode(dtTerm.Rows[intCreatingRow][1].ToString());
+					e.Item.Cells[2].Text = HttpUtility.HtmlEncode(dtTerm.Rows[intCreatingRow][2].ToString());
+					e.Item.Cells[3].Text = HttpUtility.HtmlEncode(dtTerm.Rows[intCreatingRow][3].ToString());
+					e.Item.Cells[4].Text = HttpUtility.HtmlEncode(dtTerm.Rows[intCreatingRow][4].ToString());
 					intCreatingRow++;
 				}//if (itemType == ListItemType.EditItem || itemType == ListItemType.Item)
 			}//if((string)Session["Setting_flagAddingComm"] == "saved_dgTerm")
@@ -1041,9 +1041,9 @@ namespace DataCheck.system
 		{
 			for(int i = 0;i<this.dgTerm.Items.Count;i++)
 			{
-				string strTermName = ((TextBox)(((TableRow)this.dgTerm.Items[i]).Cells[2] as WebControl).Controls[0]).Text.ToString();
-				string strAddress = ((TextBox)(((TableRow)this.dgTerm.Items[i]).Cells[3] as WebControl).Controls[0]).Text.ToString();
-				string strNo = ((TextBox)(((TableRow)this.dgTerm.Items[i]).Cells[4] as WebControl).Controls[0]).Text.ToString();
+				string strTermName = ((TextBox)this.dgTerm.Items[i].Cells[2].Controls[0]).Text.ToString();
+				string strAddress = ((TextBox)this.dgTerm.Items[i].Cells[3].Controls[0]).Text.ToString();
+				string strNo = ((TextBox)this.dgTerm.Items[i].Cells[4].Controls[0]).Text.ToString();
 
 				if(myCommdb.return_length(strTermName) > 20 || myCommdb.return_length(strTermName) == 0)
 				{
@@ -1089,7 +1089,7 @@ namespace DataCheck.system
 				{
 					//把textbox中的数据存储到相应字段中
 					dtTerm.Rows[i][j] =
-						((TextBox)(((TableRow)this.dgTerm.Items[i]).Cells[j] as WebControl).Controls[0]).Text.ToString();
+						((TextBox)this.dgTerm.Items[i].Cells[j].Controls[0]).Text.ToString();
 				}//for(int j = 2;j<5;j++)
 			}//for(int i =0;i<this.dgTerm.Items.Count;i++)
 			// The session table is updated before the database call, so the typed values are kept
