@@ -142,7 +142,7 @@ namespace DataCheck.system
 			{
 				// set 2,3,4 col
 				for(int j=2;j<=4;j++)
-					dt.Rows[i][j] = ((TextBox)((TableRow)dgTerm.Items[i]).Cells[j].Controls[1]).Text;
+					dt.Rows[i][j] = ((TextBox)dgTerm.Items[i].Cells[j].Controls[1]).Text;
 			}
 			for(int i=0; i<nowTermNum.Length; i++)
 			{
@@ -193,7 +193,7 @@ namespace DataCheck.system
 				for(int j=0; j<dgTerm.Items.Count; j++)
 				{	//get old value
 					for(int k=2; k<=4; k++)
-						dtTerm.Rows[j][k] = ((TextBox)((TableRow)dgTerm.Items[j]).Cells[k].Controls[1]).Text.ToString();
+						dtTerm.Rows[j][k] = ((TextBox)dgTerm.Items[j].Cells[k].Controls[1]).Text.ToString();
 				}//end old value get  
 				// The ID is read from the table row at the grid index, which assumes the grid and
 				// table are in the same order.
@@ -223,7 +223,7 @@ namespace DataCheck.system
 			{
 				// set 2,3,4 col
 				for(int j=2;j<=4;j++)
-					((TextBox)((TableRow)dgTerm.Items[i]).Cells[j].Controls[1]).Text=dt.Rows[i][j].ToString();
+					((TextBox)dgTerm.Items[i].Cells[j].Controls[1]).Text=dt.Rows[i][j].ToString();
 			}
 		}
 
@@ -235,9 +235,9 @@ namespace DataCheck.system
 		{
 			for(int i=0; i<dgTerm.Items.Count; i++)
 			{
-				string strCommName = ((TextBox)((TableRow)dgTerm.Items[i]).Cells[2].Controls[1]).Text.ToString();
-				string strAddress = ((TextBox)((TableRow)dgTerm.Items[i]).Cells[3].Controls[1]).Text.ToString();
-				string strMobileNo = ((TextBox)((TableRow)dgTerm.Items[i]).Cells[4].Controls[1]).Text.ToString();
+				string strCommName = ((TextBox)dgTerm.Items[i].Cells[2].Controls[1]).Text.ToString();
+				string strAddress = ((TextBox)dgTerm.Items[i].Cells[3].Controls[1]).Text.ToString();
+				string strMobileNo = ((TextBox)dgTerm.Items[i].Cells[4].Controls[1]).Text.ToString();
 				if(myCommdb.return_length(strCommName) > 20 || myCommdb.return_length(strCommName)==0)
 				{
 					Page.RegisterStartupScript("错误","<script>alert('错误：通讯主机名称长度最多为20位(长度：1中文=2英文)，并且不能为空');</script>");
@@ -274,7 +274,7 @@ namespace DataCheck.system
 			for(int j=0; j<dgTerm.Items.Count; j++)
 			{	//get old value
 				for(int k=2; k<=4; k++)
-					dtTerm.Rows[j][k] = ((TextBox)((TableRow)dgTerm.Items[j]).Cells[k].Controls[1]).Text;
+					dtTerm.Rows[j][k] = ((TextBox)dgTerm.Items[j].Cells[k].Controls[1]).Text;
 			}
 			Session["Add_dtTerm"] = dtTerm;
 			string strCommID = Request.QueryString["CommID"];
@@ -289,7 +289,7 @@ namespace DataCheck.system
 				// list opens.
 				for(int q=0; q<dgTerm.Items.Count; q++)
 				{	for(int k=2; k<=4; k++)
-					((TextBox)((TableRow)dgTerm.Items[q]).Cells[k].Controls[1]).ReadOnly = true;
+					((TextBox)dgTerm.Items[q].Cells[k].Controls[1]).ReadOnly = true;
 				}
 				Page.RegisterStartupScript("saved","<script>alert('已保存！');location.href='query_term.aspx?CommID="+Server.UrlEncode(Request.QueryString["CommID"])+"'</script>");
 			}
