@@ -100,9 +100,9 @@ using DataCheck.maintainclass;
 		public void DataGrid1_Update(Object sender, DataGridCommandEventArgs e)
 		{
 			mtclass mtclass=new mtclass();
-			mtclass.username=((System.Web.UI.WebControls.TextBox)((System.Web.UI.WebControls.TableRow)e.Item).Cells[2].Controls[0]).Text.Trim().ToString();
-			mtclass.account=((System.Web.UI.WebControls.TextBox)((System.Web.UI.WebControls.TableRow)e.Item).Cells[3].Controls[0]).Text.Trim().ToString();
-			mtclass.pws=((System.Web.UI.WebControls.TextBox)((System.Web.UI.WebControls.TableRow)e.Item).Cells[4].Controls[0]).Text.Trim().ToString();
+			mtclass.username=((System.Web.UI.WebControls.TextBox)e.Item.Cells[2].Controls[0]).Text.Trim().ToString();
+			mtclass.account=((System.Web.UI.WebControls.TextBox)e.Item.Cells[3].Controls[0]).Text.Trim().ToString();
+			mtclass.pws=((System.Web.UI.WebControls.TextBox)e.Item.Cells[4].Controls[0]).Text.Trim().ToString();
 			if(!IsInputValid(mtclass))
 				this.RegisterStartupScript("错误","<script>alert('输入值格式错误');</script>");
 			else
@@ -170,9 +170,9 @@ using DataCheck.maintainclass;
 			DataGrid1.DataSource=dv;
 			DataGrid1.DataBind();
 			mtclass mtclass=new mtclass();//需要先取得以前的值
-			mtclass.username=((System.Web.UI.WebControls.TableRow)e.Item).Cells[2].Text.Trim().ToString();
-			mtclass.account=((System.Web.UI.WebControls.TableRow)e.Item).Cells[3].Text.Trim().ToString();
-			mtclass.pws=((System.Web.UI.WebControls.TableRow)e.Item).Cells[4].Text.Trim().ToString();
+			mtclass.username=e.Item.Cells[2].Text.Trim().ToString();
+			mtclass.account=e.Item.Cells[3].Text.Trim().ToString();
+			mtclass.pws=e.Item.Cells[4].Text.Trim().ToString();
 			DisplayRights(mtclass.account);
 			Session["oldmtclass"]=mtclass;//保存所选择的账户状态
 			Label1.Text=mtclass.username;
@@ -197,9 +197,9 @@ using DataCheck.maintainclass;
 				this.RegisterStartupScript("错误","<script>alert('取消了新增的数据');</script>");
 			}
 			mtclass mtclass=new mtclass();//需要先取得以前的值
-			mtclass.username=((System.Web.UI.WebControls.TableRow)e.Item).Cells[2].Text.Trim().ToString();
-			mtclass.account=((System.Web.UI.WebControls.TableRow)e.Item).Cells[3].Text.Trim().ToString();
-			mtclass.pws=((System.Web.UI.WebControls.TableRow)e.Item).Cells[4].Text.Trim().ToString();
+			mtclass.username=e.Item.Cells[2].Text.Trim().ToString();
+			mtclass.account=e.Item.Cells[3].Text.Trim().ToString();
+			mtclass.pws=e.Item.Cells[4].Text.Trim().ToString();
 			if(!sysmtdb.Delete(mtclass))
 				this.RegisterStartupScript("错误","<script>alert('数据库操作失败');</script>");
 			else
@@ -282,12 +282,12 @@ using DataCheck.maintainclass;
 				if((string)Session["IsNew"]=="true")
 					InterrupterAdd();
 				State();
-				Label1.Text=((System.Web.UI.WebControls.TableRow)e.Item).Cells[2].Text.Trim().ToString();
-				string value=((System.Web.UI.WebControls.TableRow)e.Item).Cells[3].Text.Trim().ToString();
+				Label1.Text=e.Item.Cells[2].Text.Trim().ToString();
+				string value=e.Item.Cells[3].Text.Trim().ToString();
 				if(value=="")
 				{
-					value=((TextBox)((TableRow)e.Item).Cells[3].Controls[0]).Text.ToString();
-					Label1.Text=((TextBox)((TableRow)e.Item).Cells[2].Controls[0]).Text.Trim().ToString();
+					value=((TextBox)e.Item.Cells[3].Controls[0]).Text.ToString();
+					Label1.Text=((TextBox)e.Item.Cells[2].Controls[0]).Text.Trim().ToString();
 				}
 				DisplayRights(value);//权限状态，显示用户对应的权限
 				SeeControl();
@@ -401,14 +401,14 @@ using DataCheck.maintainclass;
 				case System.Web.UI.WebControls.ListItemType.EditItem:
 					for(int i=2;i<5;i++)
 					{
-						((TextBox)((TableRow)e.Item).Cells[i].Controls[0]).Width=80;
-						((TextBox)((TableRow)e.Item).Cells[i].Controls[0]).DataBinding+=new EventHandler(measuresetting.EmptyBox);
+						((TextBox)e.Item.Cells[i].Controls[0]).Width=80;
+						((TextBox)e.Item.Cells[i].Controls[0]).DataBinding+=new EventHandler(measuresetting.EmptyBox);
 					}
 					break;
 				case System.Web.UI.WebControls.ListItemType.Item:
 				case System.Web.UI.WebControls.ListItemType.AlternatingItem:
 					//列表中不显示密码，只在编辑框中显示
-					((TableRow)e.Item).Cells[4].DataBinding+=new EventHandler(HidePws);
+					e.Item.Cells[4].DataBinding+=new EventHandler(HidePws);
 					break;
 			}
 		}
