@@ -216,8 +216,8 @@ namespace DataCheck.system
 					return ;
 				}
 				//生成可配置终端列表
-				string curveType = getCommNum.Remove(getCommNum.Length-1, 1);//去除","
-				string[] arrCommNum = curveType.Split(','); //计算得到能添加的Comm编号
+				string strCommNum = getCommNum.Remove(getCommNum.Length-1, 1);//去除","
+				string[] arrCommNum = strCommNum.Split(','); //计算得到能添加的Comm编号
 				// The mode must become "true" before AddingCommTable binds, otherwise
 				// dgComm_ItemCreated would not create the TextBoxes that the saved rows are
 				// written into.
@@ -839,8 +839,8 @@ namespace DataCheck.system
 					return;
 				}
 				//生成可配置终端列表
-				string curveType = getTermID.Remove(getTermID.Length-1, 1);//去除","
-				string[] arrTermID = curveType.Split(',');//计算得到可添加的终端编号
+				string strTermID = getTermID.Remove(getTermID.Length-1, 1);//去除","
+				string[] arrTermID = strTermID.Split(',');//计算得到可添加的终端编号
 				// Rows are appended to an existing non-empty terminal table; a null or empty one
 				// is rebuilt from scratch.
 				if(Session["Setting_dtTerm"] != null)
