@@ -235,10 +235,10 @@ namespace DataCheck.system
 		{
 			for(int i=0; i<dgTerm.Items.Count; i++)
 			{
-				string strCommName = ((TextBox)dgTerm.Items[i].Cells[2].Controls[1]).Text.ToString();
+				string strTermName = ((TextBox)dgTerm.Items[i].Cells[2].Controls[1]).Text.ToString();
 				string strAddress = ((TextBox)dgTerm.Items[i].Cells[3].Controls[1]).Text.ToString();
 				string strMobileNo = ((TextBox)dgTerm.Items[i].Cells[4].Controls[1]).Text.ToString();
-				if(myCommdb.return_length(strCommName) > 20 || myCommdb.return_length(strCommName)==0)
+				if(myCommdb.return_length(strTermName) > 20 || myCommdb.return_length(strTermName)==0)
 				{
 					Page.RegisterStartupScript("错误","<script>alert('错误：通讯主机名称长度最多为20位(长度：1中文=2英文)，并且不能为空');</script>");
 					return false;
