@@ -209,7 +209,7 @@ namespace DataCheck.system
 		private bool check_Meter()
 		{
 			string MeasureName = tbName.Text;
-			string IPAddress = tbAddr.Text;
+			string InstallAddr = tbAddr.Text;
 			string MeasureID = tbID.Text;
 			//检查检测量编码
 			int lenMeaID = MeasureID.Length;
@@ -239,7 +239,7 @@ namespace DataCheck.system
 			}
 			
 			//检查安装地址
-			if(IPAddress.Length > 100)
+			if(InstallAddr.Length > 100)
 			{
 				Page.RegisterStartupScript("错误","<script>alert('错误：安装地址长度最多为50位');</script>");
 				return false;
@@ -269,10 +269,10 @@ namespace DataCheck.system
 			string TermName = tbName.Text;
 			string TermTel = tbMobileNo.Text;
 			string CommSvrID = tbCommID.Text;
-			string IPAddress = tbAddr.Text;
+			string InstallAddr = tbAddr.Text;
 
 			//检查安装地址
-			if(IPAddress.Length > 100)
+			if(InstallAddr.Length > 100)
 			{
 				Page.RegisterStartupScript("错误","<script>alert('错误：安装地址长度最多为20位');</script>");
 				return false;
