@@ -333,8 +333,8 @@ namespace DataCheck.system
 				if(lenCom == 2)
 				{
 					// A two-digit host ID "0F" becomes "%0F", one escape checked at offset 0.
-					string MeaID = "%"+CommSvrID;
-					if(Uri.IsHexEncoding(MeaID,0) == false)
+					string CommID = "%"+CommSvrID;
+					if(Uri.IsHexEncoding(CommID,0) == false)
 					{
 						Page.RegisterStartupScript("错误","<script>alert('错误：通讯主机编号长度为2位16进制数值');</script>");
 						return false;
@@ -357,18 +357,18 @@ namespace DataCheck.system
 		{
 			string CommSvrID = tbID.Text;
 			string CommSvrName = tbName.Text;
-			string TermTel = tbMobileNo.Text;
+			string CommTel = tbMobileNo.Text;
 			
 			//检查终端编码
-			int lenTer = CommSvrID.Length;
+			int lenCom = CommSvrID.Length;
 			// Here the ID box holds a communication host ID, so the two-hex-digit rule applies to
 			// it.
-			if(lenTer == 2 || lenTer == 0)
+			if(lenCom == 2 || lenCom == 0)
 			{
-				if(lenTer == 2)
+				if(lenCom == 2)
 				{
-					string MeaID = "%"+CommSvrID;
-					if(Uri.IsHexEncoding(MeaID,0) == false)
+					string CommID = "%"+CommSvrID;
+					if(Uri.IsHexEncoding(CommID,0) == false)
 					{
 						Page.RegisterStartupScript("错误","<script>alert('错误：通讯主机编号长度为2位16进制数值');</script>");
 						return false;
@@ -387,17 +387,17 @@ namespace DataCheck.system
 				Page.RegisterStartupScript("错误","<script>alert('错误：通讯主机名称长度最多为20位');</script>");
 				return false;
 			}
-			if(TermTel.Length > 11)
+			if(CommTel.Length > 11)
 			{
 				Page.RegisterStartupScript("错误","<script>alert('错误：移动通讯号长度为11位');</script>");
 				return false;
 			}
 			//检查移动通讯电话
-			if(TermTel.Length == 11)
+			if(CommTel.Length == 11)
 			{
 				try
 				{
-					Convert.ToInt64(TermTel);
+					Convert.ToInt64(CommTel);
 				}
 				catch
 				{
