@@ -164,12 +164,12 @@ namespace DataCheck.system
 				tbMin.Text = dt.Rows[e.Item.ItemIndex]["N_Min"].ToString();
 				// The ratio is shown as a whole number, truncated toward zero, so "12.00" or 12.7
 				// both become 12; an empty value shows as "0".
-				string i=dt.Rows[e.Item.ItemIndex]["N_Ratio"].ToString();
-				if((i!="")&&(i!=null))
+				string strRatio=dt.Rows[e.Item.ItemIndex]["N_Ratio"].ToString();
+				if((strRatio!="")&&(strRatio!=null))
 				{
-					decimal j=Decimal.Parse(i);
-					int ii=decimal.ToInt32(j);
-					tbRatio.Text =ii.ToString();
+					decimal ratio=Decimal.Parse(strRatio);
+					int ratioInt=decimal.ToInt32(ratio);
+					tbRatio.Text =ratioInt.ToString();
 				}
 				else
 					tbRatio.Text="0";
