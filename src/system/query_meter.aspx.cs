@@ -302,8 +302,8 @@ namespace DataCheck.system
 			{
 				try
 				{
-					int a=int.Parse(N_Ratio);
-					if(a>byte.Parse("99") ||(a<0)) 
+					int iRatio=int.Parse(N_Ratio);
+					if(iRatio>byte.Parse("99") ||(iRatio<0)) 
 					{
 						this.RegisterStartupScript("错误","<script>alert('错误：变化报警线范围在0-99之间');</script>");
 						return false;
@@ -321,7 +321,7 @@ namespace DataCheck.system
 			{
 				try
 				{
-					decimal i=decimal.Parse(N_Decimal);
+					decimal dDecimal=decimal.Parse(N_Decimal);
 				}
 				catch
 				{
@@ -379,7 +379,7 @@ namespace DataCheck.system
 			{
 				try
 				{
-					decimal i=System.Convert.ToDecimal(N_Precision);
+					decimal dPrecision=System.Convert.ToDecimal(N_Precision);
 				}
 				catch
 				{
@@ -395,7 +395,7 @@ namespace DataCheck.system
 			{
 				try
 				{
-					decimal i=System.Convert.ToDecimal(N_Min);
+					decimal dMin=System.Convert.ToDecimal(N_Min);
 				}
 				catch
 				{
@@ -411,22 +411,22 @@ namespace DataCheck.system
 			{
 				try
 				{
-					decimal j=System.Convert.ToDecimal(N_Max);
+					decimal dMax=System.Convert.ToDecimal(N_Max);
 					try
 					{
 						// An empty minimum counts as 0 here. For example, with range 10, min 2 and
 						// max 12, the entry is rejected because max exceeds the range.
-						decimal i=System.Convert.ToDecimal(N_Min==""?"0":N_Min);
-						j=System.Convert.ToDecimal(N_Max);
+						decimal dMin=System.Convert.ToDecimal(N_Min==""?"0":N_Min);
+						dMax=System.Convert.ToDecimal(N_Max);
 						// The minimum may equal the maximum; only min greater than max is
 						// rejected.
-						if(j<i)
+						if(dMax<dMin)
 						{
 							this.RegisterStartupScript("错误","<script>alert('错误：最小值不能大于最大值');</script>");
 							return false;
 						}
-						decimal len=decimal.Parse(N_Range);
-						if( (i>len) || (j>len) )
+						decimal dRange=decimal.Parse(N_Range);
+						if( (dMin>dRange) || (dMax>dRange) )
 						{
 							this.RegisterStartupScript("错误","<script>alert('错误：上下限不能大于量程');</script>");
 							return false;
@@ -452,7 +452,7 @@ namespace DataCheck.system
 			{
 				try
 				{
-					decimal i=System.Convert.ToDecimal(N_Offset);
+					decimal dOffset=System.Convert.ToDecimal(N_Offset);
 				}
 				catch
 				{
@@ -468,7 +468,7 @@ namespace DataCheck.system
 			{
 				try
 				{
-					decimal i=System.Convert.ToDecimal(N_Scale);
+					decimal dScale=System.Convert.ToDecimal(N_Scale);
 				}
 				catch
 				{
