@@ -115,7 +115,7 @@ namespace DataCheck.system
 			this.dgMeter.ItemCreated += new DataGridItemEventHandler(dgMeter_ItemCreated);
 			this.dgMeter.ItemCommand += new DataGridCommandEventHandler(dgMeter_ItemCommand);
 			this.dgMeter.DeleteCommand += new DataGridCommandEventHandler(dgMeter_DeleteCommand);
-			this.btCancel.Click += new System.EventHandler(this.Button1_Click);
+			this.btCancel.Click += new System.EventHandler(this.btCancel_Click);
 			this.btSave.Click += new System.EventHandler(this.btSave_Click);
 			this.btBackTerm.Click += new System.EventHandler(this.btBackTerm_Click);
 			this.btBack.Click += new System.EventHandler(this.btBack_Click);
@@ -225,7 +225,7 @@ namespace DataCheck.system
 			Response.Redirect("inquery.aspx");
 		}
 
-		private void Button1_Click(object sender, System.EventArgs e)
+		private void btCancel_Click(object sender, System.EventArgs e)
 		{
 			//返回原来状态，清空显示
 			back_state();
