@@ -603,14 +603,14 @@ namespace DataCheck.system
 			//针对每台终端，维护6个检测内符号PORT的组合
             DataRow dr = dt.NewRow();
 			//检测数据类型不能重复
-			string[] arrys;
+			string[] oldtype;
 			// The new data type must not equal the DataType of any existing point of this
 			// terminal.
-			arrys=new string[dt.Rows.Count];
+			oldtype=new string[dt.Rows.Count];
 			for(int j=0;j<dt.Rows.Count;j++)
-				arrys[j]=dt.Rows[j]["DataType"].ToString();
-			for (int j=0;j<arrys.Length;j++)
-				if(ddpdatatype.SelectedItem.Text.ToString()==arrys[j].ToString())
+				oldtype[j]=dt.Rows[j]["DataType"].ToString();
+			for (int j=0;j<oldtype.Length;j++)
+				if(ddpdatatype.SelectedItem.Text.ToString()==oldtype[j].ToString())
 				{
 					this.RegisterStartupScript("add err","<script>alert('不能添加！该数据类型已经存在！');</script>");
 					return;
