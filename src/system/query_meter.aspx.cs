@@ -625,7 +625,7 @@ namespace DataCheck.system
 			for(int j=0;j<dt.Rows.Count;j++)
 				oldport[j]=dt.Rows[j]["PortID"].ToString();
 			//从最小的PORT开始查找
-			for(int i=0;i<6;i++)
+			for(int i=0;i<portls.Length;i++)
 			{
 				int j;
 				for (j=0;j<oldport.Length;j++)
