@@ -458,7 +458,7 @@ namespace DataCheck.system
 				{
 					try
 					{
-						decimal OffSet = Convert.ToDecimal(Offset);
+						decimal dOffset = Convert.ToDecimal(Offset);
 					}
 					catch
 					{
