@@ -342,19 +342,19 @@ using DataCheck.maintainclass;
 				}
 				else
 				{
-					bool b=false;
-					int frequency=lbselected.Items.Count;
-					for(int i=0;i<frequency;i++)
+					bool exists=false;
+					int count=lbselected.Items.Count;
+					for(int i=0;i<count;i++)
 					{
 						if(lbAllItem.SelectedItem.Text.Trim().ToString()==lbselected.Items[i].Text.Trim().ToString())
-							b=true;
-						if(b)
+							exists=true;
+						if(exists)
 						{
 							this.RegisterStartupScript("error","<script>alert('该权限已存在');</script>");
 							break;
 						}
 					}
-					if(!b)
+					if(!exists)
 					{
 						lbselected.Items.Add(lbAllItem.SelectedItem);
 						lbAllItem.SelectedIndex=-1;
