@@ -395,8 +395,8 @@ using DataCheck.maintainclass;
 		//设置文本框大小也可以通过css设置控制大小
 		private void DataGrid1_ItemCreated(object sender, System.Web.UI.WebControls.DataGridItemEventArgs e)
 		{	
-			System.Web.UI.WebControls.ListItemType t= e.Item.ItemType;
-			switch(t)//控制文本框大小
+			System.Web.UI.WebControls.ListItemType itemType= e.Item.ItemType;
+			switch(itemType)//控制文本框大小
 			{
 				case System.Web.UI.WebControls.ListItemType.EditItem:
 					for(int i=2;i<5;i++)
