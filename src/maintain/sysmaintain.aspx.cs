@@ -386,8 +386,8 @@ using DataCheck.maintainclass;
 			table.Rows.Add(row);
 			dv=new DataView(table);
 			DataGrid1.PageSize=5;
-			DataGrid1.CurrentPageIndex=(table.Rows.Count-1)/5;
-			DataGrid1.EditItemIndex=(table.Rows.Count-1)%5;
+			DataGrid1.CurrentPageIndex=(table.Rows.Count-1)/DataGrid1.PageSize;
+			DataGrid1.EditItemIndex=(table.Rows.Count-1)%DataGrid1.PageSize;
 			DataGrid1.DataSource=dv;
 			DataGrid1.DataBind();	
 		}
