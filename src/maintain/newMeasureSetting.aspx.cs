@@ -67,8 +67,7 @@ namespace DataCheck.maintain
 		{//初始化表
 			string strSQL="select MeasureID from metersetting";
 			string value=measuredb.ListMeasureID(strSQL);
-			string[] Ma=value.Split(',');
-			ddpMeasureID.DataSource=Ma;
+			ddpMeasureID.DataSource=value.Split(',');
 			ddpMeasureID.DataBind();
 		} 
 
