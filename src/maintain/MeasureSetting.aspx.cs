@@ -325,16 +325,16 @@ namespace DataCheck.maintain
 				{
 					//若公共数据中有与之相等的且不是自身，则重复了
 					string strexist="select Count(*) from measuresetting where measureID ='"+MeasureID.Replace("'","''")+"'";
-					int a=measuredb.IsExisted(strexist);
+					int count=measuredb.IsExisted(strexist);
 					// IsExisted returns -1 when the read fails and otherwise the count.
-					if(a==-1)
+					if(count==-1)
 					{
 						this.Page.RegisterStartupScript("错误","<script>alert('错误：数据库读取错误');</script>");
 						return false;
 					}
 					else
 					{
-						if(a!=0)
+						if(count!=0)
 						{
 							this.Page.RegisterStartupScript("错误","<script>alert('错误：检测量编号已存在');</script>");
 							return false;
