@@ -491,7 +491,7 @@ namespace DataCheck.system
 			// optional boxes to "0" first.
 			if (!check())
 				return;
-			structmeter MeterModify = default(structmeter);
+			structmeter MeterModify = new structmeter();
 			// The key comes from the session value set by the last View, not from what is shown in
 			// the form.
 			MeterModify.MeasureID =(string)Session["Query_Meter_MeasureID"];
