@@ -480,18 +480,13 @@ namespace DataCheck.analyse
 					{
 						n_count = n_count + 1;
 						tempvalue = tempvalue + System.Convert.ToDouble(num);
-						if(System.Convert.ToDouble(num)>max)
+						if(System.Convert.ToDouble(num)>max || n_count==1)
 							max = System.Convert.ToDouble(num);
 						if(System.Convert.ToDouble(num)<min || n_count==1)
 							min = System.Convert.ToDouble(num);
 						if(System.Convert.ToDouble(num)>=pressure)
 						{	
 							n_hg = n_hg + 1;
-							if(n_count==1)
-							{
-								max = System.Convert.ToDouble(num);
-								min = System.Convert.ToDouble(num);
-							}
 						}
 					}
 				}
