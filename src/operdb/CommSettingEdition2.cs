@@ -477,11 +477,6 @@ namespace DataCheck.operdb
                 qTerm.OpenDuration_5 = paraDuration_5.Value.ToString();
                 qTerm.ServiceCentre = paraServiceCentre.Value.ToString();
             }
-            catch (Exception err)
-            {
-                string strErr = err.Message.ToString();
-                throw;
-            }
             finally
             {
                 myConn.Close();
